@@ -1,0 +1,74 @@
+Partial Public Class DetrPrint
+    Dim _tktno, _reception As String
+    Dim _mw As MainWin
+    Dim _op As OfflinePrint
+    Dim _bindsocket As Socket
+    Dim _detrtype As String
+    Public Sub New(ByVal tktno As String, ByVal reception As String, ByVal MW As MainWin, ByVal bindconfig As Socket, ByVal detrtype As String)
+        _tktno = tktno
+        ' A reception shorter than 10 characters becomes ten zeros. detrcmd is still passed the
+        ' raw argument.
+        If reception = "" Or reception.Length < 10 Then
+            _reception = "0000000000"
+        Else
+            _reception = reception
+        End If
+        _mw = MW
+        _bindsocket = bindconfig
+        _detrtype = detrtype
+        detrcmd(tktno, reception, detrtype)
+    End Sub
+
+    Public Sub New(ByVal tktno As String, ByVal reception As String, ByVal MW As OfflinePrint, ByVal bindconfig As Socket, ByVal detrtype As String)
+        _tktno = tktno
+        If reception = "" Or reception.Length < 10 Then
+            _reception = "0000000000"
+        Else
+            _reception = reception
+        End If
+        _op = MW
+        _bindsocket = bindconfig
+        _detrtype = detrtype
+        detrcmd(tktno, reception, detrtype)
+    End Sub
+
+    Public Sub detrcmd(ByVal tktno As String, ByVal reception As String, ByVal detrtype As String)
+        If detrtype = "方式1" Then
+            ' Inserts a dash after the first three characters and keeps the last ten. For example,
+            ' 7812345678901 becomes 781-2345678901.
+            If Mid(tktno, 4, 1) <> "-" Then
+                tktno = Left(tktno, 3) & "-" & Right(tktno, 10)
+            End If
+
+            ' Only the 3 + dash + 10 form, 14 characters, is queried.
+            If tktno.Length <> 14 Then
+                MsgBox("TICKET NUMBER")
+                Exit Sub
+            End If
+
+            Dim receiptdata As New Receiptdata()
+            ' When built through the OfflinePrint constructor, _mw is Nothing here.
+            Dim result As String = receiptdata.querydata2(_bindsocket.getconfigname, "行程单:电子客票", "", tktno, _mw, "0", "EN", "tipC3", True)
+            GetDetrResult(FilterTxt(result))
+            
+        ElseIf detrtype = "方式2" Then
+            ' The reply arrives later through the socket, addressed to this object.
+            _bindsocket.sendcmd("detr:tn/" & tktno, Me)
+        ElseIf detrtype = "PNR" Then
+            Dim receiptdata As New Receiptdata()
+            ' Same query as the first mode, but without dash insertion or length check.
+            Dim result As String = receiptdata.querydata2(_bindsocket.getconfigname, "行程单:电子客票", "", tktno, _mw, "0", "EN", "tipC3", True)
+            GetDetrResult(FilterTxt(result))
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Strips the control characters 0x0B and 0x1B–0x1E from the reply before it is parsed.
+    ''' </summary>
+    Private Function FilterTxt(ByVal txt As String) As String
+        Return Replace(Replace(Replace(Replace(Replace(txt, ChrW(&H1E), ""), ChrW(&H1C), ""), ChrW(&H1B), ""), ChrW(&H1D), ""), ChrW(&HB), "")
+    End Function
+    
+
+End Class
