@@ -48,8 +48,8 @@ Public Class Form1
     Private Sub ConfigGUI()
         Try
             Me.Icon = System.Drawing.Icon.ExtractAssociatedIcon(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
-            Me.Top = Form1.MousePosition.Y - ((Form1.MinimumSize.Height / 3) * 2)
-            Me.Left = Form1.MousePosition.X - ((Form1.MinimumSize.Width / 4) * 3)
+            Me.Top = Form1.MousePosition.Y - ((Me.MinimumSize.Height / 3) * 2)
+            Me.Left = Form1.MousePosition.X - ((Me.MinimumSize.Width / 4) * 3)
 
             ProgressBar1.Visible = True
             ProgressBar1.Minimum = 0
