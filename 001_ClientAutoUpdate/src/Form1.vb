@@ -47,7 +47,7 @@ Public Class Form1
 
     Private Sub ConfigGUI()
         Try
-            Me.Icon = System.Drawing.Icon.ExtractAssociatedIcon(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+            Me.Icon = System.Drawing.Icon.ExtractAssociatedIcon(System.Reflection.Assembly.GetExecutingAssembly().Location)
             Me.Top = Form1.MousePosition.Y - ((Me.MinimumSize.Height / 3) * 2)
             Me.Left = Form1.MousePosition.X - ((Me.MinimumSize.Width / 4) * 3)
 
