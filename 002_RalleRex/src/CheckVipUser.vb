@@ -9,3 +9,8 @@ Partial Public Class CheckVipUser
         Threading.ThreadPool.QueueUserWorkItem(New Threading.WaitCallback(AddressOf getvip), _username)
     End Sub
 End Class
+'GAP: skeleton, to be written
+Partial Public Class CheckVipUser
+    Private Sub getvip(ByVal state As Object)
+    End Sub
+End Class

@@ -72,3 +72,8 @@ Partial Public Class DetrPrint
     
 
 End Class
+'GAP: skeleton, to be written
+Partial Public Class DetrPrint
+    Private Sub GetDetrResult(ByVal result As String)
+    End Sub
+End Class

@@ -384,8 +384,6 @@ Partial Public Class MainWin
             End If
         End If
     End Function
-    Private Declare Function SetCaretPos Lib "User32" (ByVal x As Integer, _
-ByVal y As Integer) As Boolean
     Private Sub RichtextboxEx1_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles RichtextboxEx1.MouseUp
         ' Puts the caret back to the stored point after a mouse click.
         SetCaretPos(nowcursorpoint.X, nowcursorpoint.Y)
@@ -394,7 +392,7 @@ ByVal y As Integer) As Boolean
     Private Sub RichtextboxEx1_MouseWheel(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles RichtextboxEx1.MouseWheel
         MouseWheelRedirector.Attach(PanelEx1)
     End Sub
-    Private Sub MainWin_SizeChanged(sender As Object, e As System.EventArgs)
+    Private Sub MainWin_SizeChanged(sender As Object, e As System.EventArgs) Handles Me.SizeChanged
         If RichtextboxEx1.Height > oldrectangle Then RichtextboxEx1.Height = oldrectangle
     End Sub
 

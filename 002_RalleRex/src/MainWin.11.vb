@@ -9,7 +9,6 @@ Imports System.Runtime.InteropServices.ComVisibleAttribute
 Partial Class MainWin
     Inherits System.Windows.Forms.Form
 
-    Private Declare Function GetCaretPos Lib "user32" (ByRef lpPoint As Point) As Integer
     Private Declare Function SetCaretPos Lib "User32" (ByVal x As Integer, ByVal y As Integer) As Boolean
 
 #Region "全局定义"

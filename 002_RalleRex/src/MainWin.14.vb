@@ -106,7 +106,7 @@ Partial Public Class MainWin
             End If
         End If
     End Sub
-    Private Sub SplitContainerEx1_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs)
+    Private Sub SplitContainerEx1_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles SplitContainerEx1.SplitterMoved
     End Sub
     Private ctclass As CmdTask
     Private Sub taskToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles taskToolStripMenuItem.Click

@@ -6,7 +6,6 @@ Imports System.Data.SqlClient
 Partial Public Class MainWin
     Inherits System.Windows.Forms.Form
 
-    Const WM_CHAR As Integer = &H102
 
     Class Calc
         Private Shared spop() As String = {"asin", "acos", "atan", "csc", "sec", "cot", "sin", "cos", "tan", "lg", "ln", "abs", "rnd", "sqrt", "e", "pi"}

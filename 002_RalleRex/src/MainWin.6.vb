@@ -6,12 +6,8 @@ Partial Public Class MainWin
     Inherits System.Windows.Forms.Form
 
     Private isprinted As Boolean
-    ''' <summary>
-    ''' VK_RETURN and WM_SETTEXT are used below only as column indexes into _etermconfig: VK_RETURN
-    ''' is 13 and WM_SETTEXT is 12, not key or message codes.
-    ''' </summary>
-    Const VK_RETURN As Int32 = &HD
-    Const WM_SETTEXT As Int32 = &HC
+    ' VK_RETURN and WM_SETTEXT (MainWin.2) are used below only as column indexes into
+    ' _etermconfig: VK_RETURN is 13 and WM_SETTEXT is 12, not key or message codes.
 
     Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox

@@ -45,7 +45,7 @@ Partial Public Class MainWin
         ShortCut.ShowDialog()
     End Sub
 
-    Private Sub MainWin_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub MainWin_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
 
 
@@ -135,7 +135,7 @@ Partial Public Class MainWin
     End Sub
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         get3in1info()
         getwinver()
         getreginfo2()
@@ -205,7 +205,7 @@ Partial Public Class MainWin
 
     End Sub
 
-    Private Sub Form1_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         TabControl1.Width = Me.Width - 10
         TabControl1.Height = Me.Height - 120
         ListView1.Height = Me.Height - 350

@@ -58,7 +58,7 @@ Public Class opensslStream
     <DllImport("ssleay32.dll", EntryPoint:="SSL_CTX_check_private_key", SetLastError:=True, CallingConvention:=CallingConvention.Cdecl)>
     Public Shared Function SSL_CTX_check_private_key(ByVal ssl As IntPtr) As IntPtr
     End Function
-    Dim _mySocket As Socket
+    Dim _mySocket As System.Net.Sockets.Socket
     Dim sslCtx As IntPtr
     Public ssl_socket As IntPtr
     Dim bytesRead As Int32
@@ -67,7 +67,7 @@ Public Class opensslStream
     Public _data() As Byte
     Public _ar As IAsyncResult
 
-    Public Sub New(ByVal mySocket As Socket)
+    Public Sub New(ByVal mySocket As System.Net.Sockets.Socket)
         _mySocket = mySocket
     End Sub
 

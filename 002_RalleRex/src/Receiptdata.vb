@@ -982,3 +982,11 @@ Partial Public Class Receiptdata
 
     End Function
 End Class
+'GAP: skeleton, to be written
+Partial Public Class Receiptdata
+    Private Sub showinlistview(ByVal state As Object)
+    End Sub
+
+    Private Sub showmsgboxInMain(ByVal info As String)
+    End Sub
+End Class

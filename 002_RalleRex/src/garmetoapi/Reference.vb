@@ -137,4 +137,25 @@ Namespace garmetoapi
         End Property
     End Class
     
+    'GAP: skeleton, to be written
+    Partial Public Class Qservice
+        Public Function GetAirWebprice(ByVal str As String) As String
+            Return ""
+        End Function
+    End Class
+
+    Partial Public Class GetCTPFirstCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+        End Sub
+    End Class
+
+    Partial Public Class QeuryQrecordCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+        End Sub
+    End Class
+    
 End Namespace

@@ -1,0 +1,48 @@
+'GAP: skeleton, to be written
+Imports System.Runtime.InteropServices
+
+Partial Public Class MainWin
+    Inherits System.Windows.Forms.Form
+
+    Private Const EM_SETPARAFORMAT As Integer = &H447
+    Private Const PFM_LINESPACING As Integer = &H100
+    Private Const EM_SETMARGINS As Integer = &HD3
+    Private Const EC_LEFTMARGIN As Integer = &H1
+    Private Declare Function SendMessageLong Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+
+    Private newrichheight As Integer
+    Private startpath As String = Application.StartupPath
+
+    Private Sub CheckVer(ByVal state As Object)
+    End Sub
+
+    Private Sub tryconnecteterm(ByVal state As Object)
+    End Sub
+
+    Private Sub showlogo(ByVal url As Object)
+    End Sub
+
+    Private Sub showtip(ByVal s As String)
+    End Sub
+
+    Public Sub showrightcol(ByVal content As String)
+    End Sub
+
+    Public Sub Printxcd(ByVal content As String)
+    End Sub
+
+    Private Sub SetIEHeaderFooter()
+    End Sub
+
+    Private Sub LoadWebProc(ByVal state As Object)
+    End Sub
+
+    Private Sub openurlcq(ByVal state As Object)
+    End Sub
+
+    Private Sub GetFlightPrice(ByVal state As Object)
+    End Sub
+
+    Private Sub GetOfficePrice(ByVal state As Object)
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+'GAP: skeleton, to be written
+Public Class fontsetup
+    Inherits System.Windows.Forms.Form
+End Class
