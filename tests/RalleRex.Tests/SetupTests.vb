@@ -1,0 +1,94 @@
+Imports System.Reflection
+Imports RalleRex
+
+''' <summary>系统>设置 (SystemSetup): connection profiles in config.ini, print and receipt settings in 3in1.ini.</summary>
+Public Class SetupTests
+    Implements IDisposable
+
+    Private ReadOnly configini As String = Application.StartupPath & "\config.ini"
+    Private ReadOnly boxes As New MsgBoxAnswers
+    Private ReadOnly form As New SystemSetup
+
+    Public Sub New()
+        File.Delete(configini)
+        _etermconfig = New String(999, 13) {}
+        form.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Close()
+        boxes.Dispose()
+        File.Delete(configini)
+    End Sub
+
+    ''' <summary>config.ini as ND.DES decrypts it.</summary>
+    Private Function Profile(ByVal name As String, ByVal key As String) As String
+        Dim plain As String = Path.GetTempFileName()
+        Call New ND.DES().DecryptFile(configini, plain)
+        Profile = New Cini(plain).ReadValue(name, key)
+        File.Delete(plain)
+    End Function
+
+    <Fact>
+    Public Sub ProfileIsAddedEditedAndDeleted()
+        form.Button1.PerformClick()
+        form.confignametxt.Text = "本地"
+        form.serveriptxt.Text = "127.0.0.1"
+        form.usernametxt.Text = "agent"
+        form.passwordtxt.Text = "pw"
+        form.Button3.PerformClick()
+        Assert.Equal({"操作成功!"}, boxes.Texts)
+        Assert.Equal("127.0.0.1", Profile("本地", "SERVER_IP"))
+        Assert.Equal("agent", Profile("本地", "USERNAME"))
+        Assert.Equal("", New Cini(configini).ReadValue("本地", "SERVER_IP"))
+
+        form.TabControl1.SelectedIndex = 0
+        Dim list As New SystemSetup
+        list.Show()
+        Assert.Equal("本地", list.ConfigView1.Items(0).Text)
+        list.ConfigView1.Items(0).Selected = True
+        list.Button4.PerformClick()
+        Assert.False(list.confignametxt.Enabled)
+        list.rzmodetxt.Text = "地址认证"
+        list.bindiptxt.Text = "127.0.0.2"
+        list.Button3.PerformClick()
+        Assert.Equal("0", Profile("本地", "ISPWD"))
+        Assert.Equal("127.0.0.2", Profile("本地", "BINDIP"))
+
+        list.TabControl1.SelectedIndex = 0
+        list.ConfigView1.Items(0).Selected = True
+        list.Button2.PerformClick()
+        Assert.Equal("", Profile("本地", "CONFIGNAME"))
+        Assert.Equal(0, list.ConfigView1.Items.Count)
+        list.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EmptyProfileNameIsRefused()
+        form.Button1.PerformClick()
+        form.confignametxt.Text = "  "
+        form.Button3.PerformClick()
+        Assert.Equal({"配置名不能为空!"}, boxes.Texts)
+        Assert.False(File.Exists(configini))
+    End Sub
+End Class
+
+''' <summary>Closes each message box the program opens while it lives, keeping its text.</summary>
+Friend Class MsgBoxAnswers
+    Implements IDisposable
+    Public ReadOnly Texts As New List(Of String)
+    Private WithEvents timer As New Timer With {.Interval = 50, .Enabled = True}
+
+    Private Sub timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                Texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                f.DialogResult = DialogResult.OK
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class
