@@ -224,9 +224,9 @@ Partial Public Class MainWin
 
     End Sub
     Dim pausepress As Boolean
-    Private stbut As Button
-    Private psbut As Button
-    Public rsdata As DataGridView
+    Private stbut As New Button
+    Private psbut As New Button
+    Public rsdata As New DataGridView
     Private allowexec As Boolean
     Private Sub SendCmdList(ByVal sender As Object, ByVal e As EventArgs)
         ' One command per line of the box.
@@ -274,7 +274,7 @@ Partial Public Class MainWin
         Next
         statelable.Text = "任务停止!"
     End Sub
-    Private statelable As Label
+    Private statelable As New Label
     Private Sub ExportRst()
         Dim sf As New SaveFileDialog
         sf.DefaultExt = "*.xlsx"
@@ -289,7 +289,7 @@ Partial Public Class MainWin
                 ' name with neither extension writes nothing and shows no message.
                 If InStr(str, ".xls") > 0 Then
                     Dim clsid As Guid = New Guid("00024500-0000-0000-C000-000000000046") '接收Excel的guid  
-                    Dim app As Microsoft.Office.Interop.Excel.Application = Activator.CreateInstance(Type.GetTypeFromCLSID(clsid))
+                    Dim app As Microsoft.Office.Interop.Excel.Application = New Microsoft.Office.Interop.Excel.Application
                     ' With alerts off, SaveAs does not prompt before replacing an existing file.
                     app.DisplayAlerts = False
                     app.Workbooks.Add(True)
@@ -302,12 +302,11 @@ Partial Public Class MainWin
                     ' when the grid allows adding rows.
                     For i = 0 To rsdata.RowCount - 2
                         For b = 0 To rsdata.ColumnCount - 2
-                            ' A cell with no value makes ToString throw. The Catch below then
-                            ' reports the whole export as failed.
-                            arr.SetValue(rsdata.Rows(i).Cells(b).Value.ToString(), i, b)
+                            ' A cell with no value is written empty.
+                            arr.SetValue(rsdata.Rows(i).Cells(b).Value & "", i, b)
                         Next
                     Next
-                    Dim rng2 As Microsoft.Office.Interop.Excel.Range = app.Range(app.Cells(1, 1), app.Cells(rsdata.RowCount, rsdata.ColumnCount))
+                    Dim rng2 As Microsoft.Office.Interop.Excel.Range = app.Range(app.Cells(2, 1), app.Cells(rsdata.RowCount + 1, rsdata.ColumnCount))
                     rng2.Value2 = arr
                     app.Workbooks.Item(1).SaveAs(str)
                     app.Quit()
@@ -323,7 +322,7 @@ Partial Public Class MainWin
                     sb.Append(vbTab)
                     For i = 0 To rsdata.Rows.Count - 2
                         For b = 0 To rsdata.ColumnCount - 2
-                            sb.Append(rsdata.Rows(i).Cells(b).Value.ToString() + vbTab)
+                            sb.Append(rsdata.Rows(i).Cells(b).Value & vbTab)
                         Next
                     Next
                     sw.Write(sb)
@@ -373,7 +372,7 @@ Partial Public Class MainWin
         End Try
 
     End Sub
-    Private exportbut As Button
+    Private exportbut As New Button
     Public Sub Pauselabel(ByVal cmdn As String)
         stbut.Enabled = True
         statelable.Text = "意外中断在第" + cmdn + "条任务！"

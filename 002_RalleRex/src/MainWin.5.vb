@@ -7,7 +7,7 @@ Partial Public Class MainWin
 
     Private curuser As String
     Private tasktabid As Integer
-    Private cmdtext As RichTextBox
+    Private cmdtext As New RichTextBox
 
     Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
