@@ -119,6 +119,7 @@ Partial Class LocalInfo
         'desctxt
         '
         Me.desctxt.Location = New System.Drawing.Point(100, 170)
+        Me.desctxt.AcceptsReturn = True
         Me.desctxt.Multiline = True
         Me.desctxt.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.desctxt.Name = "desctxt"
