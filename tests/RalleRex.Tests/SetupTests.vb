@@ -64,6 +64,33 @@ Public Class SetupTests
     End Sub
 
     <Fact>
+    Public Sub PrintAndReceiptSettingsAreSavedAndReadBackByGet3in1info()
+        Dim ini As String = Application.StartupPath & "\3in1.ini"
+        File.Delete(ini)
+        NowMainWin = New MainWin
+        form.TabControl1.SelectedIndex = 2
+        form.lptprint.Checked = True
+        form.lptname.Text = "LPT2:"
+        form.Csystem.Checked = True
+        form.beginnum.Text = "100"
+        form.endnum.Text = "150"
+        form.nownum.Text = "120"
+        form.ComboBox3.Text = "英文"
+        form.CheckBox1.Checked = True
+        form.Button8.PerformClick()
+        Assert.Equal({"操作成功!"}, boxes.Texts)
+        Assert.Equal("当前报销凭证号:120 剩余:31", NowMainWin.Label3.Text)
+
+        islpt = False
+        cpnr = False
+        showprice = False
+        get3in1info()
+        File.Delete(ini)
+        Assert.True(islpt And cpnr And showprice)
+        Assert.Equal({"LPT2:", "100", "150", "120", "英文"}, {lptno, beginno, endno, nowno, invoicelang})
+    End Sub
+
+    <Fact>
     Public Sub EmptyProfileNameIsRefused()
         form.Button1.PerformClick()
         form.confignametxt.Text = "  "
