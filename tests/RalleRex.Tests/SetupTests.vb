@@ -100,20 +100,36 @@ Public Class SetupTests
     End Sub
 End Class
 
-''' <summary>Closes each message box the program opens while it lives, keeping its text.</summary>
+''' <summary>
+''' Answers the dialogs the program opens while it lives: each message box is closed and its text
+''' kept; a file dialog is given the next name of SaveAs and its save button pressed.
+''' </summary>
 Friend Class MsgBoxAnswers
     Implements IDisposable
     Public ReadOnly Texts As New List(Of String)
+    Public ReadOnly SaveAs As New Queue(Of String)
     Private WithEvents timer As New Timer With {.Interval = 50, .Enabled = True}
 
     Private Sub timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                Texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                Texts.Add(CStr(Field(f, "msgbox_text")))
                 f.DialogResult = DialogResult.OK
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible AndAlso SaveAs.Count > 0 Then
+                Dim dialog As Object = Field(f, "owner")
+                CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = SaveAs.Dequeue()
+                CType(Field(dialog, "openSaveButton"), Button).PerformClick()
             End If
         Next
     End Sub
+
+    Private Shared Function Field(ByVal o As Object, ByVal name As String) As Object
+        Dim t As Type = o.GetType()
+        While t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) Is Nothing
+            t = t.BaseType
+        End While
+        Return t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
