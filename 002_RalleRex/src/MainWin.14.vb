@@ -301,7 +301,7 @@ Partial Public Class MainWin
                     ' The "- 2" leaves out the last grid row, which is the new-row placeholder
                     ' when the grid allows adding rows.
                     For i = 0 To rsdata.RowCount - 2
-                        For b = 0 To rsdata.ColumnCount - 2
+                        For b = 0 To rsdata.ColumnCount - 1
                             ' A cell with no value is written empty.
                             arr.SetValue(rsdata.Rows(i).Cells(b).Value & "", i, b)
                         Next
@@ -321,7 +321,7 @@ Partial Public Class MainWin
                     ' single line that starts with a tab.
                     sb.Append(vbTab)
                     For i = 0 To rsdata.Rows.Count - 2
-                        For b = 0 To rsdata.ColumnCount - 2
+                        For b = 0 To rsdata.ColumnCount - 1
                             sb.Append(rsdata.Rows(i).Cells(b).Value & vbTab)
                         Next
                     Next
