@@ -63,6 +63,11 @@ Partial Public Class DetrPrint
 
     End Sub
 
+    ''' <summary>The reply to "detr:tn/..." (方式2), handed on by the socket.</summary>
+    Public Sub detrresult(ByVal result As String)
+        GetDetrResult(FilterTxt(result))
+    End Sub
+
     ''' <summary>
     ''' Strips the control characters 0x0B and 0x1B–0x1E from the reply before it is parsed.
     ''' </summary>

@@ -16,7 +16,22 @@ Partial Public Class MainWin
     Private Sub CheckVer(ByVal state As Object)
     End Sub
 
+    ''' <summary>
+    ''' Connects the default profile (DEFAULT 1) at start, as 连接默认配置 does. Queued from Form1_Load:
+    ''' the work waits for the window's thread, so the profiles have been read by then.
+    ''' </summary>
     Private Sub tryconnecteterm(ByVal state As Object)
+        Me.Invoke(New MethodInvoker(
+            Sub()
+                For i As Integer = 0 To UBound(_etermconfig)
+                    If _etermconfig(i, 0) = "" Then Exit For
+                    If Val(_etermconfig(i, 8)) = 1 Then
+                        showprocess(5, ProgressBar2)
+                        connectdefault()
+                        Exit For
+                    End If
+                Next
+            End Sub))
     End Sub
 
     Private Sub showlogo(ByVal url As Object)
