@@ -1,0 +1,85 @@
+Imports System.Diagnostics
+Imports RalleRex
+
+''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>
+Public Class SocketTests
+    Implements IDisposable
+
+    Private ReadOnly _port As Integer = FreePort()
+    Private ReadOnly _tlsport As Integer = FreePort()
+    Private ReadOnly _host As Process = Start("EtermHost", _port & " " & _tlsport, _port)
+    Private ReadOnly _mw As New MainWin
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each s As Socket In Socket.allsocket.Values.Cast(Of Socket).ToList()
+            s.client_close(False)
+        Next
+        _host.Kill()
+        _mw.Dispose()
+    End Sub
+
+    Private Function Connect(ByVal pass As String, Optional ByVal security As String = "0") As Socket
+        ' The window's handle lets the socket's callbacks run (on Application.DoEvents). The refusal
+        ' test goes without: its message box would wait for a click.
+        If pass <> "WRONG" Then
+            Dim h As IntPtr = _mw.Handle
+        End If
+        Return New Socket("P1", "127.0.0.1", CStr(If(security = "1", _tlsport, _port)), "1", "agent01", pass, "", "", security, _mw, 0)
+    End Function
+
+    ''' <summary>Pumps the window's messages (the socket's callbacks) until done or 15 s.</summary>
+    Private Shared Function Until(ByVal done As Func(Of Boolean)) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While Not done() And sw.ElapsedMilliseconds < 15000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return done()
+    End Function
+
+    <Fact>
+    Public Sub SignsInAndShowsAReplyFormatted()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        Assert.Same(s, Socket.allsocket("P1"))
+        s.sendcmd("AV PEKSHA/16JUN", 0)
+        Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("MU5102")))
+        Assert.EndsWith(TrgCode, _mw.RichtextboxEx1.Text.TrimEnd())
+        Assert.Equal("AV PEKSHA/16JUN", Module1.nowcmd)
+    End Sub
+
+    <Fact>
+    Public Sub RefusesAWrongPassword()
+        Dim s As Socket = Connect("WRONG")
+        Assert.True(Until(Function() Not Socket.allsocket.ContainsKey("P1")))
+        Assert.False(s._etermconn)
+    End Sub
+
+    <Fact>
+    Public Sub SignsInOverTls()
+        Dim s As Socket = Connect("PASS01", "1")
+        Assert.True(Until(Function() s._etermconn))
+    End Sub
+
+    <Fact>
+    Public Sub CloseSignsOffAndTurnsTheButtonsBack()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        _mw.ToolStripButton1.Enabled = True
+        s.client_close(False)
+        Assert.False(s._etermconn)
+        Assert.False(Socket.allsocket.ContainsKey("P1"))
+        Assert.True(Until(Function() Not _mw.ToolStripButton1.Enabled))
+    End Sub
+
+    <Fact>
+    Public Sub CatchcabinBooksFromTheAvailability()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        _eterm_catchcabin(0, 0) = "T1"
+        ' The task reads the AV reply, finds class Y open on the flight and books it with sd..@i.
+        Dim task As New Catchcabin(s, "T1", "", CStr(Now.AddHours(1)), "60", "PEK", "SHA", "MU5102", "16JUN", "0900", "ZHANG/SAN", "Y", "", "0", "", "", "")
+        Assert.Equal("8", _eterm_catchcabin(0, 12))
+        Assert.Matches("^[A-Z0-9]{6}$", _eterm_catchcabin(0, 13))
+    End Sub
+End Class
