@@ -13,13 +13,31 @@ Partial Public Class MainWin
     Private newrichheight As Integer
     Private startpath As String = Application.StartupPath
 
+    ''' <summary>
+    ''' Form1_Load queues the update check on a pool thread under this name.
+    ''' </summary>
     Private Sub CheckVer(ByVal state As Object)
+        checkversion()
     End Sub
 
     Private Sub tryconnecteterm(ByVal state As Object)
     End Sub
 
+    ''' <summary>
+    ''' Shows the page in the browser tab; runs on a pool thread, so the navigation goes to the UI
+    ''' thread through webnav.
+    ''' </summary>
     Private Sub showlogo(ByVal url As Object)
+        Try
+            Me.Invoke(New webnavCallBack(AddressOf webnav), New Object() {CStr(url)})
+        Catch ex As Exception
+            Debug.WriteLine(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub abToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles abToolStripMenuItem.Click
+        showlogo(exepath & "logo.html")
+        TabControl1.SelectedTab = TabPage2
     End Sub
 
     Private Sub showtip(ByVal s As String)

@@ -10,7 +10,7 @@ Partial Public Class MainWin
     Private Shared Function SendMessage(ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     End Function
     Public startsocket As Socket
-    Private recentcmd As ArrayList
+    Private recentcmd As New ArrayList
     Private hcmd As Integer
     Private getzerofromright As Boolean
     Private posint As Integer

@@ -2,7 +2,7 @@ Imports System.IO
 Partial Public Class MainWin
     Inherits System.Windows.Forms.Form
 
-    Dim passengerlist As ArrayList
+    Dim passengerlist As New ArrayList
 
     ''' <summary>
     ''' Fills passengerlist in booking order, so index n - 1 holds passenger n. The list is cleared

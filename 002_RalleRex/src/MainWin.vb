@@ -162,12 +162,13 @@ Partial Public Class MainWin
         getkeyfun()
         GetMyServerList()
         GetTaskInfo()
+        GetIdInfo()
         InitDictinary()
 
         ToolStripButton1.Enabled = False
         Dim IntlastPos As Integer
-        IntlastPos = InStrRev(Application.ExecutablePath, "\")
-        ' The trailing backslash is kept, so "dir\app.exe" gives "dir\" and exepath & "logo.html"
+        IntlastPos = InStrRev(Application.ExecutablePath, IO.Path.DirectorySeparatorChar)
+        ' The trailing separator is kept, so "dir\app.exe" gives "dir\" and exepath & "logo.html"
         ' forms a full path.
         exepath = Strings.Left(Application.ExecutablePath, IntlastPos)
         SplitContainer1.SplitterDistance = 250

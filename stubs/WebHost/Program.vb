@@ -1,6 +1,7 @@
 ' Stand-in for the web servers the programs download from (the update server that holds the MSI
 ' and version.html, and the other plain pages): an HTTP server on loopback that serves the files
-' of one folder.
+' of one folder by their names, whatever path the request puts before the name (so a folder that
+' holds version.html answers .../any/path/version.html).
 '   WebHost.exe <port> <folder>
 Imports System.Net
 
@@ -24,9 +25,9 @@ Module Program
     End Sub
 
     Private Sub Serve(ByVal context As HttpListenerContext, ByVal folder As String)
-        Dim relative As String = Uri.UnescapeDataString(context.Request.Url.AbsolutePath).TrimStart("/"c)
-        Dim file As String = Path.GetFullPath(Path.Combine(folder, relative))
-        If Not file.StartsWith(folder) OrElse Not IO.File.Exists(file) Then
+        Dim name As String = Path.GetFileName(Uri.UnescapeDataString(context.Request.Url.AbsolutePath))
+        Dim file As String = Path.Combine(folder, name)
+        If name = "" OrElse Not IO.File.Exists(file) Then
             context.Response.StatusCode = 404
             Return
         End If
