@@ -248,7 +248,9 @@ Partial Class MainWin
     End Sub
 
     Private Sub ToolStripMenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
-        System.Diagnostics.Process.Start("http://www.vendorsite.example")
+        ' As 帮助 on the toolbar: the program's web tab, not Process.Start.
+        webnav(helpsiteurl)
+        TabControl1.SelectedTab = TabPage2
     End Sub
 #End Region
 #Disable Warning BC42105 ' 函数的所有代码路径未返回值
@@ -270,7 +272,8 @@ Partial Class MainWin
         ' A failure while wiring the page shows an error message in the tab instead of leaving it
         ' blank.
         Try
-            AddHandler webbrwsr.Document.Window.Error, AddressOf Window_Error
+            ' Mono's browser has no engine, so there is no Document whose script errors to catch.
+            If webbrwsr.Document IsNot Nothing Then AddHandler webbrwsr.Document.Window.Error, AddressOf Window_Error
             AddHandler webbrwsr.DocumentCompleted, AddressOf Document_Compelte
             AddHandler webbrwsr.Navigating, AddressOf wb_navigating
             AddHandler webbrwsr.NewWindowWithTaget, AddressOf wb_newindowswithtage

@@ -466,7 +466,9 @@ chk:        For Each o As String In spop
         End If
     End Sub
     Private Sub ToolStripButton6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton6.Click
-        ' Process.Start with a URL opens it in the default browser.
-        System.Diagnostics.Process.Start("http://www.vendor-home.example")
+        ' Process.Start with a URL can start no browser under Mono (it throws), so the page opens in
+        ' the program's own web tab, as 关于 does.
+        webnav(helphomeurl)
+        TabControl1.SelectedTab = TabPage2
     End Sub
 End Class

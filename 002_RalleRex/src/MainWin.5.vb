@@ -414,7 +414,8 @@ Partial Public Class MainWin
         n1.Focus()
         n1.Visible = True
         Try
-            AddHandler n1.Document.Window.Error, AddressOf Window_Error
+            ' Mono's browser has no engine, so there is no Document whose script errors to catch.
+            If n1.Document IsNot Nothing Then AddHandler n1.Document.Window.Error, AddressOf Window_Error
             AddHandler n1.DocumentCompleted, AddressOf Document_Compelte
             AddHandler n1.Navigating, AddressOf wb_navigating
             AddHandler n1.NewWindowWithTaget, AddressOf wb_newindowswithtage
@@ -443,7 +444,8 @@ Partial Public Class MainWin
         n1.Dock = DockStyle.Fill
         n1.ScriptErrorsSuppressed = True
         n1.DocumentText = ""
-        AddHandler n1.Document.Window.Error, AddressOf Window_Error
+        ' Mono's browser has no engine, so there is no Document whose script errors to catch.
+        If n1.Document IsNot Nothing Then AddHandler n1.Document.Window.Error, AddressOf Window_Error
         AddHandler n1.DocumentCompleted, AddressOf Document_Compelte
         n1.Focus()
         n1.Visible = True
@@ -535,7 +537,7 @@ Partial Public Class MainWin
 
         If Not startsocket Is Nothing Then
             If startsocket._etermconn Then
-                wba._wb.Navigate("http://119.254.233.14/OpenGP/login/forwardLogin.action")
+                wba._wb.Navigate(opengpurl)
             Else
                 wba._wb.Navigate(exepath & "error.html")
             End If

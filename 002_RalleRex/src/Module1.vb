@@ -82,6 +82,9 @@ Module Module1
     Public _cmdtip As String = ""
     Public _nocabincolor As Boolean = False
     Public updateserverurl As String = ""
+    Public opengpurl As String = ""
+    Public helphomeurl As String = ""
+    Public helpsiteurl As String = ""
     Public def_printer As String = ""
     Public NowMainWin As MainWin
     Public paperformat As String = "test"
@@ -610,6 +613,20 @@ Module Module1
             ' An empty URL falls back to the built-in host.
             If updateserverurl = "" Then
                 updateserverurl = "app.update.example"
+            End If
+
+            ' The procurement tab and the help pages; empty falls back to the built-in addresses.
+            opengpurl = MyIni.ReadValue("OPENGP", "URL")
+            If opengpurl = "" Then
+                opengpurl = "http://119.254.233.14/OpenGP/login/forwardLogin.action"
+            End If
+            helphomeurl = MyIni.ReadValue("HELP", "HOME")
+            If helphomeurl = "" Then
+                helphomeurl = "http://www.vendor-home.example"
+            End If
+            helpsiteurl = MyIni.ReadValue("HELP", "SITE")
+            If helpsiteurl = "" Then
+                helpsiteurl = "http://www.vendorsite.example"
             End If
 
             _formatavs = MyIni.ReadValue("OTHS", "FORMATAVS")

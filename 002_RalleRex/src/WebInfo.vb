@@ -47,6 +47,7 @@ Public Class WebInfo
             ' The flag is cleared before sending so that sendwebbyte picks the non-LCC frames.
             _isDoLCC = False
             sendwebbyte(0)
+            receivepage("yunjia.html")
         Catch ex As Exception
         End Try
     End Function
@@ -60,6 +61,30 @@ Public Class WebInfo
         _wb = wb
         _isDoLCC = True
         sendwebbyte(1)
+        receivepage("lcc.html")
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the connection has handed over the whole answer to the frame just sent (Socket
+    ''' appends each tunnel frame to apidataresult and sets endreceive at the last one; timesum
+    ''' counts only once DoYunJia has started the timer), then writes the answer's page beside the
+    ''' exe, gunzipped when its head says so, and shows that file in the browser.
+    ''' </summary>
+    Private Sub receivepage(ByVal filename As String)
+        Do While Not _endreceive And timesum < 30
+            Threading.Thread.Sleep(50)
+        Loop
+        If Not _endreceive Or _apidataresult Is Nothing Then Exit Sub
+        Dim head As String = Text.Encoding.ASCII.GetString(_apidataresult)
+        Dim bodystart As Integer = InStr(head, vbCrLf & vbCrLf) + 3
+        If bodystart = 3 Then Exit Sub
+        Dim body() As Byte = _apidataresult.Skip(bodystart).ToArray()
+        If InStr(Left(head, bodystart), "Content-Encoding: gzip", CompareMethod.Text) > 0 Then
+            DecompressFileFrombyte(body, exepath & filename)
+        Else
+            IO.File.WriteAllBytes(exepath & filename, body)
+        End If
+        _wb.BeginInvoke(New MainWin.showwebwinCallBack(AddressOf _mainwin.showwebwin), _wb, exepath & filename)
     End Sub
 
     ''' <summary>
