@@ -13,9 +13,9 @@ Public Class sdtranslate
         Dim ipos1 As Integer
         Dim iclass As Integer
         Dim iname As Integer = 0
-        ' Only CRLF breaks lines. A lone CR or LF stays inside a line, which is why FormatTerm
-        ' strips them.
-        asplit = Split(sdstr, vbCrLf)
+        ' CRLF or a lone LF breaks lines (Mono's text box ends a typed line with LF). A lone CR
+        ' stays inside a line, which is why FormatTerm strips it.
+        asplit = Split(Replace(sdstr, vbCrLf, vbLf), vbLf)
         For ig = 0 To asplit.Length - 1
             ' InStr is 1-based. With the marker at 5, the flight number starts at 8 (ipos + 3) and
             ' the weekday at 19 (ipos + 14).

@@ -8,14 +8,14 @@ Public Class WebTabsTests
     Public Sub SegmentLinesOfAnRtReplyBecomeChineseItineraryLines()
         Using f As New sdtranslate()
             f.Show()
-            ' As the stand-in host's RT shows a booking (lines as the screen gets them), and one
-            ' segment line with its terminals after the "E", as the host's real screens end them.
+            ' As the stand-in host's RT shows a booking, typed into the box (Mono ends a typed line
+            ' with LF); then a segment line with its terminals after the "E", as real screens end it.
             f.TextBox1.Text = Join({
                 " 1.ZHANG/SAN 2.LI/SI HX1234",
                 " 3.  CA1501 Y   TU16JUN  PEKSHA HK2   0800 1010          E",
                 " 4.  MU5101 Y   SA20JUN  SHAPEK HK2   0700 0915          E",
                 " 5.  CZ3100 B   MO22JUN  PEKCAN HK2   0800 1115          E",
-                " 6.CT 13800000000"}, vbCrLf)
+                " 6.CT 13800000000"}, vbLf)
             f.Button1.PerformClick()
             Assert.Equal("1. 国航CA1501 6月16日(周二) 北京首都机场-上海虹桥机场 起飞08:00 到达10:10" & vbCrLf &
                          "2. 东航MU5101 6月20日(周六) 上海虹桥机场-北京首都机场 起飞07:00 到达09:15" & vbCrLf &
