@@ -25,6 +25,36 @@ Public Class CmdTaskTests
         GetType(MainWin).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(win, args)
     End Sub
 
+    Private Function Field(ByVal name As String) As Object
+        Return GetType(MainWin).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(win)
+    End Function
+
+    <Fact>
+    Public Sub ATasksResultsReachTheGrid()
+        Dim port As Integer = FreePort()
+        Dim host As Diagnostics.Process = Start("EtermHost", port & " " & FreePort(), port)
+        Try
+            Dim h As IntPtr = win.Handle
+            win.startsocket = New Socket("P1", "127.0.0.1", CStr(port), "1", "agent01", "PASS01", "", "", "0", win, 0)
+            CType(Field("cmdtext"), RichTextBox).Text = "AV PEKSHA/16JUN" & vbLf & "DETR:TN/9991234567890" & vbLf & "RT HX1234"
+            Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+            While Not win.startsocket._etermconn And sw.ElapsedMilliseconds < 15000
+                Application.DoEvents()
+            End While
+            [Call]("SendCmdList", Nothing, EventArgs.Empty)
+            Dim status As Label = Field("statelable")
+            While Not status.Text.Contains("完成") And sw.ElapsedMilliseconds < 30000
+                Application.DoEvents()
+            End While
+            Assert.Equal("3条任务完成!累计指令数：4", status.Text)
+            Assert.Equal({"i", "AV PEKSHA/16JUN", "DETR:TN/9991234567890", "RT HX1234"}, win.rsdata.Rows.Cast(Of DataGridViewRow).Take(4).Select(Function(r) CStr(r.Cells(0).Value)))
+            Assert.Contains("CA1501", CStr(win.rsdata.Rows(1).Cells(2).Value))
+        Finally
+            win.startsocket.client_close(False)
+            host.Kill()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ExportsWriteTheGridRows()
         win.rsaddline("CA1501,PEK,SHA^0")
