@@ -3,12 +3,16 @@
  * screen shows for the control bytes) and UTF-8, which is what Mono hands over for an LPStr;
  * CreateFileA opens a file or device through Mono's own file layer (System.IO.MonoIO.Open), so the
  * handle it returns serves a FileStream, with the DOS device names LPTn and COMn taken as
- * /dev/lp(n-1) and /dev/ttyS(n-1). Built by RalleRex.vbproj into libkernel32.so beside the exe;
+ * /dev/lp(n-1) and /dev/ttyS(n-1); a machine with no /dev/lp(n-1) gets the file LPTn.prn beside this
+ * library in its place, written anew by each job. Built by RalleRex.vbproj into libkernel32.so beside the exe;
  * App.config maps the DLL name to it. */
+#define _GNU_SOURCE
+#include <dlfcn.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <string.h>
 #include <strings.h>
+#include <sys/stat.h>
 
 typedef struct _Mono Mono;
 extern Mono *mono_get_root_domain(void);
@@ -121,9 +125,19 @@ intptr_t CreateFileA(const char *name, uint32_t access, uint32_t share, intptr_t
         return -1;
     if (!fileaccess)
         fileaccess = 1;
-    if (!strncasecmp(name, "LPT", 3) && sscanf(name + 3, "%d", &n) == 1 && n > 0)
+    if (!strncasecmp(name, "LPT", 3) && sscanf(name + 3, "%d", &n) == 1 && n > 0) {
+        struct stat st;
         snprintf(path, sizeof path, "/dev/lp%d", n - 1);
-    else if (!strncasecmp(name, "COM", 3) && sscanf(name + 3, "%d", &n) == 1 && n > 0)
+        if (stat(path, &st) != 0) {
+            Dl_info info;
+            char *slash;
+            path[0] = 0;
+            if (dladdr((void *)CreateFileA, &info) && info.dli_fname) snprintf(path, sizeof path, "%s", info.dli_fname);
+            slash = strrchr(path, '/');
+            snprintf(slash ? slash + 1 : path, sizeof path - (slash ? (size_t)(slash + 1 - path) : 0), "LPT%d.prn", n);
+            mode = 2;
+        }
+    } else if (!strncasecmp(name, "COM", 3) && sscanf(name + 3, "%d", &n) == 1 && n > 0)
         snprintf(path, sizeof path, "/dev/ttyS%d", n - 1);
     else
         snprintf(path, sizeof path, "%s", name);
