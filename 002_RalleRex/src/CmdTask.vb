@@ -43,6 +43,9 @@ Public Class CmdTask
                 End If
             End If
         Next
+        ' A finished task leaves Alltasks, so that 停止任务 (which stops the first entry) finds the
+        ' running one.
+        Me.Dispose()
         ' Invoke runs recoverbut on the UI thread with the last reply, or an empty string if that
         ' reply timed out.
         _mainwin.Invoke(New MainWin.recoverbutCallBack(AddressOf _mainwin.recoverbut), tempstr)

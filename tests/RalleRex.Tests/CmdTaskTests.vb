@@ -49,6 +49,22 @@ Public Class CmdTaskTests
             Assert.Equal("3条任务完成!累计指令数：4", status.Text)
             Assert.Equal({"i", "AV PEKSHA/16JUN", "DETR:TN/9991234567890", "RT HX1234"}, win.rsdata.Rows.Cast(Of DataGridViewRow).Take(4).Select(Function(r) CStr(r.Cells(0).Value)))
             Assert.Contains("CA1501", CStr(win.rsdata.Rows(1).Cells(2).Value))
+
+            ' A finished task has left Alltasks, so that 停止任务 stops a second, longer one part way.
+            Assert.Empty(CmdTask.Alltasks)
+            CType(Field("cmdtext"), RichTextBox).Text = String.Join(vbLf, Enumerable.Repeat("RT HX1234", 200))
+            [Call]("SendCmdList", Nothing, EventArgs.Empty)
+            While win.rsdata.RowCount < 10 And sw.ElapsedMilliseconds < 45000
+                Application.DoEvents()
+            End While
+            [Call]("StopCmd")
+            Dim stopped As Integer = win.rsdata.RowCount
+            For i As Integer = 1 To 40
+                Application.DoEvents()
+                Threading.Thread.Sleep(25)
+            Next
+            Assert.InRange(win.rsdata.RowCount, stopped, stopped + 1)
+            Assert.Equal("任务停止!", status.Text)
         Finally
             win.startsocket.client_close(False)
             host.Kill()
