@@ -262,11 +262,12 @@ Public Class Socket
         ElseIf TypeOf target Is DetrPrint Then
             CType(target, DetrPrint).detrresult(text)
         ElseIf TypeOf target Is CmdTask Then
-            ' The task's grid gets a row: the command and the reply's lines (13 columns at most).
+            ' The task's grid gets a row: the command and the reply's lines (13 columns at most),
+            ' without the "," and "^" that rsaddline splits on.
             Dim task As CmdTask = CType(target, CmdTask)
             Dim row As New List(Of String) From {cmd}
             For Each line As String In Split(Replace(text, ChrW(16), ""), vbCr)
-                If Trim(line) <> "" And row.Count < 13 Then row.Add(Replace(line, ",", " "))
+                If Trim(line) <> "" And row.Count < 13 Then row.Add(Replace(Replace(line, ",", " "), "^", " "))
             Next
             tell(New MainWin.rsaddlineCallBack(AddressOf _mainwin.rsaddline), Join(row.ToArray(), ",") & "^" & task.tempi)
             task.tempstr = "ok:" & _cmdcount

@@ -48,7 +48,7 @@ Public Class CmdTaskTests
             End While
             Assert.Equal("3条任务完成!累计指令数：4", status.Text)
             Assert.Equal({"i", "AV PEKSHA/16JUN", "DETR:TN/9991234567890", "RT HX1234"}, win.rsdata.Rows.Cast(Of DataGridViewRow).Take(4).Select(Function(r) CStr(r.Cells(0).Value)))
-            Assert.Contains("CA1501", CStr(win.rsdata.Rows(1).Cells(2).Value))
+            Assert.Contains("MU5102", CStr(win.rsdata.Rows(1).Cells(4).Value))
 
             ' A finished task has left Alltasks, so that 停止任务 stops a second, longer one part way.
             Assert.Empty(CmdTask.Alltasks)
