@@ -1,17 +1,36 @@
 ''' <summary>
 ''' The terminal box: a RichTextBox that inserts RTF at a character position, inserts a token with
 ''' its command hidden behind it, and draws the caret one character wide.
+''' Where Mono's RichTextBox differs from RichEdit on Windows in what the terminal's formatting relies
+''' on, this box does as RichEdit does: its RTF has CR LF line ends, setting it adds no line at the
+''' end, ForeColor colours all its text,
+''' RTF put in without a colour or font table takes the colour and font given to the selection, and
+''' characters beyond ASCII in RTF reach the box.
 ''' </summary>
 Public Class RichtextboxEx
     Inherits RichTextBox
 
     ''' <summary>
     ''' Puts rtf in at the 0-based character position; the caret ends after it. text is the plain
-    ''' form of the same content.
+    ''' form of the same content: what the RTF holds beyond it is left out (the closing paragraph
+    ''' mark that a RichTextBox writes, and on Mono one more for each time the caller's box had its
+    ''' Rtf set). The text takes the box's text colour, which the caller's RTF carries on Windows
+    ''' (Mono writes no colour for a box's ForeColor).
     ''' </summary>
     Public Sub InsertRtf(ByVal text As String, ByVal rtf As String, ByVal position As Integer)
+        Dim before As Integer = Me.TextLength
         Me.Select(position, 0)
         Me.SelectedRtf = rtf
+        Dim after As Integer = position + Me.TextLength - before
+        Dim length As Integer = Replace(text, vbCrLf, vbLf).Length
+        If after > position + length Then
+            Me.Select(position + length, after - position - length)
+            Me.SelectedText = ""
+            after = position + length
+        End If
+        Me.Select(position, after - position)
+        Me.SelectionColor = Me.ForeColor
+        Me.Select(after, 0)
     End Sub
 
     ''' <summary>
@@ -31,4 +50,99 @@ Public Class RichtextboxEx
         CreateCaret(Me.Handle, IntPtr.Zero, width, Me.Font.Height)
         ShowCaret(Me.Handle)
     End Sub
+
+    Public Shadows Property Rtf As String
+        Get
+            Return Windowslines(MyBase.Rtf)
+        End Get
+        Set(ByVal value As String)
+            MyBase.Rtf = Escaped(value)
+            ' RichEdit takes the last paragraph mark as the end of the text; Mono makes a line of it.
+            If System.Text.RegularExpressions.Regex.IsMatch(value, "\\par\s*}\s*$") And Me.Text.EndsWith(vbLf) Then
+                Me.Select(Me.TextLength - 1, 1)
+                Me.SelectedText = ""
+            End If
+        End Set
+    End Property
+
+    Public Shadows Property SelectedRtf As String
+        Get
+            Return Windowslines(MyBase.SelectedRtf)
+        End Get
+        Set(ByVal value As String)
+            Dim start As Integer = Me.SelectionStart
+            Dim rest As Integer = Me.TextLength - Me.SelectionLength
+            MyBase.SelectedRtf = Escaped(value)
+            Dim after As Integer = start + Me.TextLength - rest
+            Me.Select(start, after - start)
+            If InStr(value, "\colortbl") = 0 Then MyBase.SelectionColor = _color
+            If InStr(value, "\fonttbl") = 0 And _font IsNot Nothing Then MyBase.SelectionFont = _font
+            Me.Select(after, 0)
+        End Set
+    End Property
+
+    ' The colour and font last given to the selection, which RTF without its own takes (Mono's
+    ' SelectionColor and SelectionFont do not read back what was set for an empty selection).
+    Private _color As Color = Color.Black
+    Private _font As Font
+
+    Public Shadows Property SelectionColor As Color
+        Get
+            Return MyBase.SelectionColor
+        End Get
+        Set(ByVal value As Color)
+            MyBase.SelectionColor = value
+            _color = value
+        End Set
+    End Property
+
+    Public Shadows Property SelectionFont As Font
+        Get
+            Return MyBase.SelectionFont
+        End Get
+        Set(ByVal value As Font)
+            MyBase.SelectionFont = value
+            _font = value
+        End Set
+    End Property
+
+    Public Overrides Property ForeColor As Color
+        Get
+            Return MyBase.ForeColor
+        End Get
+        Set(ByVal value As Color)
+            MyBase.ForeColor = value
+            Dim start As Integer = Me.SelectionStart
+            Dim length As Integer = Me.SelectionLength
+            Me.SelectAll()
+            Me.SelectionColor = value
+            Me.Select(start, length)
+            Me.SelectionColor = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' RTF as RichEdit writes it: CR LF line ends (Mono writes LF) and characters beyond Latin-1 as
+    ''' \u escapes (Mono writes them as \' with four hex digits, which no reader takes).
+    ''' </summary>
+    Private Shared Function Windowslines(ByVal rtf As String) As String
+        rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "\\'([0-9A-F]{4})", Function(m) "\u" & CShort(Convert.ToInt32(m.Groups(1).Value, 16) - If(Convert.ToInt32(m.Groups(1).Value, 16) > 32767, 65536, 0)) & "?")
+        Return rtf.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
+    End Function
+
+    ''' <summary>
+    ''' RTF with its characters beyond ASCII written as \u escapes: RichEdit reads them in the
+    ''' system code page, Mono's reader makes "?" of them.
+    ''' </summary>
+    Private Shared Function Escaped(ByVal rtf As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In rtf
+            If AscW(c) > 127 Then
+                sb.Append("\u" & CShort(AscW(c) - If(AscW(c) > 32767, 65536, 0)) & "?")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString()
+    End Function
 End Class

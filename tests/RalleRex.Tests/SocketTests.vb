@@ -1,4 +1,5 @@
 Imports System.Diagnostics
+Imports System.Drawing
 Imports RalleRex
 
 ''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>
@@ -45,6 +46,9 @@ Public Class SocketTests
         s.sendcmd("AV PEKSHA/16JUN", 0)
         Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("MU5102")))
         Assert.EndsWith(TrgCode, _mw.RichtextboxEx1.Text.TrimEnd())
+        ' update_av_info colours the open classes: MU5102's "YA" cell.
+        _mw.RichtextboxEx1.Select(_mw.RichtextboxEx1.Text.IndexOf("YA", _mw.RichtextboxEx1.Text.IndexOf("MU5102")), 2)
+        Assert.Equal(Color.FromArgb(Val(_cabinAcolor)).ToArgb(), _mw.RichtextboxEx1.SelectionColor.ToArgb())
         Assert.Equal("AV PEKSHA/16JUN", Module1.nowcmd)
     End Sub
 
