@@ -3,7 +3,7 @@
 ''' its command hidden behind it, and draws the caret one character wide.
 ''' Where Mono's RichTextBox differs from RichEdit on Windows in what the terminal's formatting relies
 ''' on, this box does as RichEdit does: its RTF has CR LF line ends, setting it adds no line at the
-''' end, ForeColor colours all its text,
+''' end, it reports the size of its content, ForeColor colours all its text,
 ''' RTF put in without a colour or font table takes the colour and font given to the selection, and
 ''' characters beyond ASCII in RTF reach the box.
 ''' </summary>
@@ -122,11 +122,27 @@ Public Class RichtextboxEx
     End Property
 
     ''' <summary>
-    ''' RTF as RichEdit writes it: CR LF line ends (Mono writes LF) and characters beyond Latin-1 as
-    ''' \u escapes (Mono writes them as \' with four hex digits, which no reader takes).
+    ''' RichEdit reports the size of its content after each change (ContentsResized), by which the
+    ''' terminal sizes this box; Mono does not.
+    ''' </summary>
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        Dim height As Integer = Me.GetPositionFromCharIndex(Me.TextLength).Y + Me.Font.Height
+        If height <> _contentheight Then
+            _contentheight = height
+            OnContentsResized(New ContentsResizedEventArgs(New Rectangle(0, 0, Me.Width, height)))
+        End If
+    End Sub
+    Private _contentheight As Integer
+
+    ''' <summary>
+    ''' RTF as RichEdit writes it: CR LF line ends (Mono writes LF), control characters as \'hh (Mono
+    ''' writes them as they are) and characters beyond Latin-1 as \u escapes (Mono writes them as \'
+    ''' with four hex digits, which no reader takes).
     ''' </summary>
     Private Shared Function Windowslines(ByVal rtf As String) As String
         rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "\\'([0-9A-F]{4})", Function(m) "\u" & CShort(Convert.ToInt32(m.Groups(1).Value, 16) - If(Convert.ToInt32(m.Groups(1).Value, 16) > 32767, 65536, 0)) & "?")
+        rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "[\x00-\x08\x0B\x0C\x0E-\x1F]", Function(m) "\'" & Hex(AscW(m.Value)).ToLower().PadLeft(2, "0"c))
         Return rtf.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
     End Function
 
