@@ -12,12 +12,12 @@ Public Class SocketTests
     Private ReadOnly _mw As New MainWin
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each s As Socket In Socket.allsocket.Values.Cast(Of Socket).ToList()
-            s.client_close(False)
-        Next
+        If _socket IsNot Nothing Then _socket.client_close(False)
         _host.Kill()
         _mw.Dispose()
     End Sub
+
+    Private _socket As Socket
 
     Private Function Connect(ByVal pass As String, Optional ByVal security As String = "0") As Socket
         ' The window's handle lets the socket's callbacks run (on Application.DoEvents). The refusal
@@ -25,7 +25,8 @@ Public Class SocketTests
         If pass <> "WRONG" Then
             Dim h As IntPtr = _mw.Handle
         End If
-        Return New Socket("P1", "127.0.0.1", CStr(If(security = "1", _tlsport, _port)), "1", "agent01", pass, "", "", security, _mw, 0)
+        _socket = New Socket("P1", "127.0.0.1", CStr(If(security = "1", _tlsport, _port)), "1", "agent01", pass, "", "", security, _mw, 0)
+        Return _socket
     End Function
 
     ''' <summary>Pumps the window's messages (the socket's callbacks) until done or 15 s.</summary>
