@@ -4,7 +4,8 @@
 ''' Where Mono's RichTextBox differs from RichEdit on Windows in what the terminal's formatting relies
 ''' on, this box does as RichEdit does: its RTF has CR LF line ends, setting it adds no line at the
 ''' end, it reports the size of its content, ForeColor colours all its text,
-''' RTF put in without a colour or font table takes the colour and font given to the selection, and
+''' RTF put in without a colour or font table takes the colour and font given to the selection, line
+''' breaks after RTF put in stay, and
 ''' characters beyond ASCII in RTF reach the box.
 ''' </summary>
 Public Class RichtextboxEx
@@ -72,8 +73,15 @@ Public Class RichtextboxEx
         Set(ByVal value As String)
             Dim start As Integer = Me.SelectionStart
             Dim rest As Integer = Me.TextLength - Me.SelectionLength
+            Dim breaks As Integer = Lines(Me.Text) - Lines(Me.SelectedText) + System.Text.RegularExpressions.Regex.Matches(value, "\\par(?![a-z])").Count
             MyBase.SelectedRtf = Escaped(value)
             Dim after As Integer = start + Me.TextLength - rest
+            If Lines(Me.Text) < breaks And after < Me.TextLength Then
+                ' Mono drops the line break that follows where paragraphs are put in.
+                after += 1
+                Me.Select(after, 0)
+                MyBase.SelectedText = vbLf
+            End If
             Me.Select(start, after - start)
             If InStr(value, "\colortbl") = 0 Then MyBase.SelectionColor = _color
             If InStr(value, "\fonttbl") = 0 And _font IsNot Nothing Then MyBase.SelectionFont = _font
@@ -144,6 +152,10 @@ Public Class RichtextboxEx
         rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "\\'([0-9A-F]{4})", Function(m) "\u" & CShort(Convert.ToInt32(m.Groups(1).Value, 16) - If(Convert.ToInt32(m.Groups(1).Value, 16) > 32767, 65536, 0)) & "?")
         rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "[\x00-\x08\x0B\x0C\x0E-\x1F]", Function(m) "\'" & Hex(AscW(m.Value)).ToLower().PadLeft(2, "0"c))
         Return rtf.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
+    End Function
+
+    Private Shared Function Lines(ByVal text As String) As Integer
+        Return text.Length - text.Replace(vbLf, "").Length
     End Function
 
     ''' <summary>
