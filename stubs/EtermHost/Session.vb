@@ -97,14 +97,16 @@ Public Class Session
         _stream.Write(f.ToArray(), 0, f.Count)
     End Sub
 
-    ' ---- sign-in: user CR password CR counter; an empty password asks for the address sign-in ----
+    ' ---- sign-in: user CR password CR counter; no password: sign-in by the address (the user may be left out) ----
 
     Private Function SignIn(ByVal login As String) As Boolean
         Dim parts() As String = login.Split(ChrW(13))
         _user = parts(0).ToUpperInvariant()
         Dim pass As String = If(parts.Length > 1, parts(1), "")
         If pass = "" Then
-            If Not Addresses.ContainsKey(_user) OrElse Addresses(_user) <> _address Then
+            ' Sign-in by the address: the user whose address the connection comes from.
+            _user = Addresses.FirstOrDefault(Function(a) a.Value = _address And (_user = "" Or a.Key = _user)).Key
+            If _user Is Nothing Then
                 Send(AscW("e"c), "地址认证失败!" & _address)
                 Return False
             End If

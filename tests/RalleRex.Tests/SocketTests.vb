@@ -61,6 +61,22 @@ Public Class SocketTests
     End Sub
 
     <Fact>
+    Public Sub SignsInByAddressFromTheBoundAddress()
+        Dim h As IntPtr = _mw.Handle
+        _socket = New Socket("P1", "127.0.0.1", CStr(_port), "0", "", "", "127.0.0.2", "", "0", _mw, 0)
+        Assert.True(Until(Function() _socket._etermconn))
+    End Sub
+
+    <Fact>
+    Public Sub RefundKeySendsItsFrameAndShowsTheForm()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        _mw.startsocket = s
+        _mw.refund("i")
+        Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("REFUND   INFORMATION   FORM")))
+    End Sub
+
+    <Fact>
     Public Sub SignsInOverTls()
         Dim s As Socket = Connect("PASS01", "1")
         Assert.True(Until(Function() s._etermconn))
