@@ -129,6 +129,15 @@ Public Class RichtextboxEx
         End Set
     End Property
 
+    ''' <summary>Saves the box; as RTF, in the form its Rtf gives (Mono's own file would not read back).</summary>
+    Public Shadows Sub SaveFile(ByVal path As String, ByVal fileType As RichTextBoxStreamType)
+        If fileType = RichTextBoxStreamType.RichText Then
+            IO.File.WriteAllText(path, Me.Rtf)
+        Else
+            MyBase.SaveFile(path, fileType)
+        End If
+    End Sub
+
     ''' <summary>
     ''' RichEdit reports the size of its content after each change (ContentsResized), by which the
     ''' terminal sizes this box; Mono does not.
