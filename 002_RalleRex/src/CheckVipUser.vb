@@ -9,8 +9,19 @@ Partial Public Class CheckVipUser
         Threading.ThreadPool.QueueUserWorkItem(New Threading.WaitCallback(AddressOf getvip), _username)
     End Sub
 End Class
-'GAP: skeleton, to be written
 Partial Public Class CheckVipUser
+    ''' <summary>
+    ''' Asks the web service whether the user is a VIP and, if so, shows the VIP buttons on the
+    ''' main window's thread. A failed call leaves the buttons hidden.
+    ''' </summary>
     Private Sub getvip(ByVal state As Object)
+        Try
+            Dim etservice As New ETservice.itermAPIClient
+            If etservice.Queryvip(CStr(state)) Then
+                _mwin.Invoke(New MainWin.checkvipcallback(AddressOf _mwin.checkvip), _username)
+            End If
+            etservice.Close()
+        Catch ex As Exception
+        End Try
     End Sub
 End Class

@@ -72,8 +72,29 @@ Partial Public Class DetrPrint
     
 
 End Class
-'GAP: skeleton, to be written
 Partial Public Class DetrPrint
-    Private Sub GetDetrResult(ByVal result As String)
+    ''' <summary>
+    ''' Takes a ticket display (from querydata2, or the host's reply to "detr:tn/" that the
+    ''' connection hands over) to the form that asked. The offline form lists each ticket; a PNR
+    ''' query gives "ticket,,display" entries joined by "##,". The main window fills its offline
+    ''' receipt panel. A reply without a passenger line is the host's refusal and is shown as it is.
+    ''' </summary>
+    Public Sub GetDetrResult(ByVal result As String)
+        If InStr(result, "PASSENGER:", CompareMethod.Text) = 0 Then
+            MsgBox(result)
+            Exit Sub
+        End If
+        If Not _op Is Nothing Then
+            For Each entry As String In Split(result, "##,")
+                Dim p As Integer = InStr(entry, ",,")
+                If _detrtype = "PNR" And p > 0 Then
+                    _op.Invoke(New OfflinePrint.addtktnoCallBack(AddressOf _op.addtktno), Left(entry, p - 1), Mid(entry, p + 2))
+                Else
+                    _op.Invoke(New OfflinePrint.addtktnoCallBack(AddressOf _op.addtktno), _tktno, entry)
+                End If
+            Next
+        ElseIf Not _mw Is Nothing Then
+            _mw.Invoke(New MainWin.inidetrcallback(AddressOf _mw.inidetr), result)
+        End If
     End Sub
 End Class

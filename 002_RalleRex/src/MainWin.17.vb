@@ -25,13 +25,45 @@ Partial Public Class MainWin
     Private Sub showtip(ByVal s As String)
     End Sub
 
+    ''' <summary>
+    ''' Shows a receipt or itinerary in the right column. The XML names its stylesheet (INV.xsl,
+    ''' STD\ItinBSPCHS.xsl ...) relative to the program's folder, so it is shown from a file there.
+    ''' </summary>
     Public Sub showrightcol(ByVal content As String)
+        Dim xmlfile As String = startpath & "\xcd.xml"
+        My.Computer.FileSystem.WriteAllText(xmlfile, content, False, System.Text.Encoding.GetEncoding(936))
+        WebBrowser3.Navigate(xmlfile)
     End Sub
 
+    ''' <summary>
+    ''' Prints a receipt's fixed-layout text on the printer and paper of the print settings
+    ''' (3in1.ini [PRINTER] / [PAPER]), moved by the left and top blanks (millimetres).
+    ''' </summary>
     Public Sub Printxcd(ByVal content As String)
+        nowreceiptdata = content
+        If def_printer <> "" Then PrintDocument1.PrinterSettings.PrinterName = def_printer
+        For Each size As System.Drawing.Printing.PaperSize In PrintDocument1.PrinterSettings.PaperSizes
+            If size.PaperName = paperformat Then
+                PrintDocument1.DefaultPageSettings.PaperSize = size
+                Exit For
+            End If
+        Next
+        PrintDocument1.Print()
     End Sub
 
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        e.Graphics.PageUnit = GraphicsUnit.Millimeter
+        e.Graphics.DrawString(nowreceiptdata, New Font(nowfont, 10), Brushes.Black, CSng(Val(leftblank)), CSng(Val(topblank)))
+    End Sub
+
+    ''' <summary>
+    ''' Empties the header and footer that the browser prints on each page of an itinerary.
+    ''' </summary>
     Private Sub SetIEHeaderFooter()
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Internet Explorer\PageSetup")
+            key.SetValue("header", "")
+            key.SetValue("footer", "")
+        End Using
     End Sub
 
     Private Sub LoadWebProc(ByVal state As Object)

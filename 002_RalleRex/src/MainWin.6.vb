@@ -511,7 +511,8 @@ Partial Public Class MainWin
                 End If
 
                 If islpt = False Then
-                    If WebBrowser3.Document IsNot Nothing Then
+                    ' The list counts too: on Mono the browser has no engine and no document.
+                    If WebBrowser3.Document IsNot Nothing Or ListView1.Items.Count > 0 Then
                         ' When the check box is shown and ticked, every row in the list is
                         ' printed. Otherwise only one row is printed.
                         If CheckBox1.Visible = True And CheckBox1.Checked = True Then

@@ -11,6 +11,7 @@ Partial Public Class Receiptdata
     Private _rebackdata As String
     Private _configname As String
     Private timesum As Integer
+    Private WithEvents receiptTimer As New Timers.Timer(1000)
     Private aKey() As Byte
     Private abCipher() As Byte
     Private ispnr As Boolean = False
@@ -123,9 +124,12 @@ Partial Public Class Receiptdata
                     Exit For
                 End If
             Next
+            ' The timer adds one to timesum every second, so a reply is awaited about 30 seconds.
+            receiptTimer.Enabled = True
             While _rebackdata = "" And timesum < 30
                 System.Threading.Thread.Sleep(50)
             End While
+            receiptTimer.Enabled = False
             Diagnostics.Debug.WriteLine("_rebackdata:" + _rebackdata)
             If InStr(_rebackdata, "<Method>6</Method>", CompareMethod.Text) > 0 Then
                 aKey = System.Text.Encoding.Default.GetBytes("<BLOWFISH_KEY_METHOD6>")
@@ -401,9 +405,12 @@ Partial Public Class Receiptdata
                     Exit For
                 End If
             Next
+            ' The timer adds one to timesum every second, so a reply is awaited about 30 seconds.
+            receiptTimer.Enabled = True
             While _rebackdata = "" And timesum < 30
                 System.Threading.Thread.Sleep(50)
             End While
+            receiptTimer.Enabled = False
             Diagnostics.Debug.WriteLine("_rebackdata:" + _rebackdata)
             If InStr(_rebackdata, "<Method>6</Method>", CompareMethod.Text) > 0 Then
                 aKey = System.Text.Encoding.Default.GetBytes("<BLOWFISH_KEY_METHOD6>")
@@ -982,11 +989,29 @@ Partial Public Class Receiptdata
 
     End Function
 End Class
-'GAP: skeleton, to be written
 Partial Public Class Receiptdata
-    Private Sub showinlistview(ByVal state As Object)
+    Private Sub receiptTimer_tick(ByVal sender As Object, ByVal e As EventArgs) Handles receiptTimer.Elapsed
+        timesum = timesum + 1
     End Sub
 
+    ''' <summary>
+    ''' Puts one result (ticket number and content) into the main window's ticket list, on the
+    ''' window's own thread.
+    ''' </summary>
+    Private Sub showinlistview(ByVal state As Object)
+        Dim result As tktnolist = CType(state, tktnolist)
+        _mwcontrol.Invoke(New MainWin.addtktnoCallBack(AddressOf _mwcontrol.addtktno), _mwcontrol.ListView1, result.tktno, result.tktcontent)
+    End Sub
+
+    ''' <summary>
+    ''' Shows a message box on the main window's thread, or directly when the query has no main
+    ''' window (the offline form's queries).
+    ''' </summary>
     Private Sub showmsgboxInMain(ByVal info As String)
+        If _mwcontrol Is Nothing Then
+            MsgBox(info)
+        Else
+            _mwcontrol.Invoke(New MainWin.showmsgboxCallBack(Sub(text As String) MsgBox(text)), info)
+        End If
     End Sub
 End Class
