@@ -4,6 +4,7 @@ Public Class OfflinePrint
     Delegate Sub inidetrcallback(ByVal detrdata As String)
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Me.ListView1.Items.Clear()
+        Me.tnumber.Items.Clear()
         If rb1.Checked = True Then
             Dim getdtr As New DetrPrint(TextBox1.Text, nowno, Me, NowMainWin.startsocket, rb1.Text)
         Else
@@ -527,8 +528,10 @@ Public Class OfflinePrint
     End Function
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        ' The list is cleared so tickets from an earlier lookup are not mixed into this one.
+        ' The list and the ticket box are cleared so tickets from an earlier lookup are not mixed
+        ' into this one.
         Me.ListView1.Items.Clear()
+        Me.tnumber.Items.Clear()
         Dim getdtr As New DetrPrint(TextBox2.Text, nowno, Me, NowMainWin.startsocket, "PNR")
 
     End Sub

@@ -807,7 +807,7 @@ Partial Public Class Receiptdata
                              IIf(NVA(i) = "" And NVB(i) = "", "             ", NVB(i).PadRight(6) + "/" + NVA(i).PadRight(6)) & " " & _
                              baggage(i).PadRight(3) & " " & _
                              stopcode(i).PadRight(12) & Chr(13)
-            byticket = byticket + Microsoft.VisualBasic.Space(5) + boardterminal(i).PadRight(2) + offterminal(i).PadRight(2) + " RL:" + PNRNO.PadRight(6) + " /" + AIRLINEPNRNO.PadRight(6) + SYSTEM.PadRight(2) + Chr(13)
+            byticket = byticket + Microsoft.VisualBasic.Space(5) + boardterminal(i).PadRight(2) + offterminal(i).PadRight(2) + " RL:" + PNRNO.PadRight(6) + "  /" + AIRLINEPNRNO.PadRight(6) + SYSTEM.PadRight(2) + Chr(13)
             If i = ProviderService.Count - 2 Then
                 byticket = byticket + "  TO: " & offcity(i) & Chr(13)
             End If
