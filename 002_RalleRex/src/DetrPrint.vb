@@ -79,7 +79,7 @@ Partial Public Class DetrPrint
     ''' query gives "ticket,,display" entries joined by "##,". The main window fills its offline
     ''' receipt panel. A reply without a passenger line is the host's refusal and is shown as it is.
     ''' </summary>
-    Public Sub GetDetrResult(ByVal result As String)
+    Private Sub GetDetrResult(ByVal result As String)
         If InStr(result, "PASSENGER:", CompareMethod.Text) = 0 Then
             MsgBox(result)
             Exit Sub

@@ -1,7 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography
 Imports System.Text.RegularExpressions
-Imports System.Xml
 Imports Org.BouncyCastle.Crypto.Engines
 Imports Org.BouncyCastle.Crypto.Parameters
 
@@ -12,8 +11,7 @@ Imports Org.BouncyCastle.Crypto.Parameters
 ''' its first 31 characters moved to the end. Replies carry their content Blowfish-ECB encrypted
 ''' (PKCS#5 padding) and base64-coded, under the key that their Method names; a PNR's ticket list
 ''' is LZARI-packed (the lzari stand-in) and base64-coded inside that, marked COMPRESS. Refusals
-''' come as a plain ErrorReason. The tickets are kept in tickets.xml beside the program, one
-''' ITINERARY each, in the reply's own form; detr:tn/ shows the same ticket as a DETR screen.
+''' come as a plain ErrorReason. The tickets are the host's (the TICKET lines of data.txt).
 ''' </summary>
 Public Module Receipts
     Private Declare Function Comdata Lib "lzari" (ByVal source As Byte(), ByVal sourceLength As Integer, ByVal target As Byte(), ByRef targetLength As Integer) As IntPtr
@@ -44,117 +42,80 @@ Public Module Receipts
                 Return "<Response><Method>8</Method><RESULT>ITTN " & ittn & " VOID OK</RESULT></Response>"
             Case "ITIN:TNLIST/"
                 Dim list As New StringBuilder("<DETRCN>")
-                For Each t As XmlElement In ByPnr(what)
-                    list.Append("<TICKET><TKTN>" & Field(t, "TKTN").Replace("-", "") & "</TKTN><TKTSTATUS>" & Field(t, "TKTSTATUS") & "</TKTSTATUS></TICKET>")
+                For Each t As Ticket In ByPnr(what)
+                    list.Append("<TICKET><TKTN>" & t.Number & "</TKTN><TKTSTATUS>" & Status(t) & "</TKTSTATUS></TICKET>")
                 Next
                 list.Append("</DETRCN>")
                 Dim packed As String = Convert.ToBase64String(Lzari(Ansi.GetBytes(list.ToString())))
                 Return "<Response><Method>6</Method><COMPRESS>Y</COMPRESS><DETRCN>" & Seal(packed, Key6) & "</DETRCN></Response>"
             Case "OPENPNR:"
-                Dim tickets As List(Of XmlElement) = ByPnr(what)
-                If tickets.Count = 0 Then Return Refuse("NO PNR")
+                Dim found As List(Of Ticket) = ByPnr(what)
+                If found.Count = 0 Then Return Refuse("NO PNR")
                 Dim text As New StringBuilder()
                 text.Append("PNR " & what & vbLf)
-                For Each t As XmlElement In tickets
-                    text.Append(Field(t, "NAME") & "  " & Field(t, "TKTN") & "  " & Route(t) & vbLf)
+                For Each t As Ticket In found
+                    text.Append(t.Passenger.PadRight(16) & Dashed(t.Number) & "  " & t.From & "-" & t.[To] & " " & t.Flight & " " & t.Cls & " " & t.Day & " " & t.Departs & vbLf)
                 Next
                 Return "<Response><Method>6</Method><PNR>" & Seal(text.ToString(), Key6) & "</PNR></Response>"
         End Select
-        Dim ticket As XmlElement = ByTicket(what)
+        Dim ticket As Ticket = ByTicket(what)
         If ticket Is Nothing Then Return Refuse("TICKET NUMBER " & what & " NOT FOUND")
         Select Case m.Groups(1).Value
             Case "ITIN:TN/", "ITIN:CN/"
-                Return "<Response><Method>6</Method><ITINERARY>" & Seal(ticket.InnerXml, Key6) & "</ITINERARY></Response>"
+                Return "<Response><Method>6</Method><ITINERARY>" & Seal(Itinerary(ticket), Key6) & "</ITINERARY></Response>"
             Case "VTINV "
-                Return "<Response><Method>8</Method><TKT>" & Seal("ITTN " & ittn & " TKTN " & Field(ticket, "TKTN") & " VOID OK" & vbLf, Key8) & "</TKT></Response>"
+                Return "<Response><Method>8</Method><TKT>" & Seal("ITTN " & ittn & " TKTN " & Dashed(ticket.Number) & " VOID OK" & vbLf, Key8) & "</TKT></Response>"
             Case Else
                 Return "<Response><Method>8</Method><TKT>" & Seal(Receipt(ticket, ittn), Key8) & "</TKT></Response>"
         End Select
     End Function
 
-    ''' <summary>The DETR screen of a ticket (detr:tn/&lt;ticket&gt;), or the host's refusal.</summary>
-    Public Function Detr(ByVal ticketno As String) As String
-        Dim t As XmlElement = ByTicket(ticketno.Replace("-", "").Trim())
-        If t Is Nothing Then Return "ET TICKET NUMBER IS NOT EXIST" & vbCr
-        Dim segs As XmlNodeList = t.SelectNodes(".//SEGMENT")
-        Dim s As New StringBuilder()
-        s.Append("ISSUED BY: " & Field(t, "ISSUEDBY").PadRight(26) & "ORG/DST: " & Field(segs(0), "ORIGIN") & "/" & Field(segs(segs.Count - 1), "DEST") & Space(17) & Field(t, "ET") & vbCr)
-        s.Append("E/R: " & Field(t, "ER") & vbCr)
-        s.Append("TOUR CODE: " & Space(51) & Field(t, "RECEIPTPNT") & vbCr)
-        s.Append("PASSENGER: " & Field(t, "NAME") & vbCr)
-        s.Append("EXCH: " & Field(t, "EXCHTKT").PadRight(30) & "CONJ TKT: " & Field(t, "CONJTKT") & vbCr)
-        For i As Integer = 0 To segs.Count - 1
-            Dim g As XmlNode = segs(i)
-            s.Append(Field(g, "STOPS").PadRight(2) & If(i = 0, "FM:", "TO:") & (i + 1) & Field(g, "ORIGIN") & " " & Field(g, "AIRLINE").PadRight(2) & Field(g, "FLIGHTNO").PadLeft(8) & " " &
-                     Field(g, "CLASS").PadLeft(2) & " " & Field(g, "DATE").PadRight(5) & " " & Field(g, "DEPTIME").PadRight(4) & " " & Field(g, "SEATSTATUS").PadRight(2) & " " &
-                     Field(g, "FAREBASIS").PadRight(10) & " " & Field(g, "NVB").PadRight(6) & "/" & Field(g, "NVA").PadRight(6) & " " & Field(g, "BAGGAGE").PadRight(3) & " " & Field(g, "SEGSTATUS").PadRight(12) & vbCr)
-            s.Append(Space(5) & Field(g, "ORI_TERMINAL").PadRight(2) & Field(g, "DEST_TERMINAL").PadRight(2) & " RL:" & Field(t, "PNRNO").PadRight(6) & "  /" & Field(t, "AIRLINEPNRNO").PadRight(6) & Field(t, "SYSTEM").PadRight(2) & vbCr)
-        Next
-        s.Append("  TO: " & Field(segs(segs.Count - 1), "DEST") & vbCr)
-        s.Append("FC: " & Field(t, "FC") & vbCr)
-        s.Append("FARE:".PadRight(16) & Amount(t.SelectSingleNode(".//TICKETFARE")) & "|FOP:" & Field(t, "PAYMENTTYPE") & vbCr)
-        For Each tax As XmlNode In t.SelectNodes(".//TAX")
-            s.Append("TAX:".PadRight(16) & Amount(tax) & "|" & vbCr)
-        Next
-        s.Append("TOTAL:".PadRight(16) & Amount(t.SelectSingleNode(".//TOTALFARE")) & "|TKTN: " & Field(t, "TKTN") & vbCr)
-        Return s.ToString()
+    ''' <summary>A ticket in the form the itinerary reply carries.</summary>
+    Private Function Itinerary(ByVal t As Ticket) As String
+        Dim airline As String = t.Flight.Substring(0, 2)
+        Return "<TICKETS><TICKET><TKTN>" & Dashed(t.Number) & "</TKTN><PNRNO>" & t.Pnr & "</PNRNO><AIRLINEPNRNO></AIRLINEPNRNO><SYSTEM>1E</SYSTEM><ET>BSP-D</ET>" &
+               "<TKTSTATUS>" & Status(t) & "</TKTSTATUS><ISSUEDBY>" & airline & "</ISSUEDBY><ER>NON-END</ER></TICKET></TICKETS>" &
+               "<PASSENGERLIST><PASSENGER><NAME>" & t.Passenger & "</NAME></PASSENGER></PASSENGERLIST>" &
+               "<SEGMENTS><SEGMENT><NORMAL><AIRLINE>" & airline & "</AIRLINE><FLIGHTNO>" & t.Flight.Substring(2) & "</FLIGHTNO><DATE>" & t.Day & "</DATE><CLASS>" & t.Cls & "</CLASS>" &
+               "<SEATSTATUS>OK</SEATSTATUS><SEGSTATUS>" & If(t.Refunded, "REFUNDED", "OPEN FOR USE") & "</SEGSTATUS><STOPS>O</STOPS><ORIGIN>" & t.From & "</ORIGIN><DEST>" & t.[To] & "</DEST>" &
+               "<DEPTIME>" & t.Departs & "</DEPTIME><BAGGAGE>20K</BAGGAGE><FAREBASIS>" & t.Cls & "</FAREBASIS></NORMAL></SEGMENT></SEGMENTS>" &
+               "<FCS><FC>" & t.From & " " & airline & " " & t.[To] & " " & t.Fare & "CNY" & t.Fare & "END</FC></FCS>" &
+               "<FARES><TICKETFARE><AMOUNT>" & t.Fare & "</AMOUNT><CURRENCY>CNY</CURRENCY></TICKETFARE>" &
+               "<TAX><AMOUNT>" & t.TaxCN & "CN</AMOUNT><CURRENCY>CNY</CURRENCY></TAX><TAX><AMOUNT>" & t.TaxYQ & "YQ</AMOUNT><CURRENCY>CNY</CURRENCY></TAX>" &
+               "<TOTALFARE><AMOUNT>" & Total(t) & "</AMOUNT><CURRENCY>CNY</CURRENCY></TOTALFARE></FARES><FPS><PAYMENTTYPE>CASH</PAYMENTTYPE></FPS>"
     End Function
 
-    ''' <summary>The receipt's printed lines: number, passenger, route, fare and ticket.</summary>
-    Private Function Receipt(ByVal t As XmlElement, ByVal ittn As String) As String
-        Dim s As New StringBuilder()
-        s.Append("ITTN: " & ittn & vbLf)
-        s.Append(" " & Field(t, "NAME").PadRight(16) & Field(t, "CARDNUMBER").PadRight(29) & Field(t, "ER") & vbLf)
-        s.Append(" " & Field(t, "PNRNO") & vbLf)
-        For Each g As XmlNode In t.SelectNodes(".//SEGMENT")
-            s.Append("  " & Field(g, "ORIGIN").PadRight(6) & Field(g, "DEST").PadRight(6) & Field(g, "AIRLINE") & Field(g, "FLIGHTNO").PadRight(7) & Field(g, "CLASS").PadRight(2) &
-                     Field(g, "DATE").PadRight(6) & Field(g, "DEPTIME").PadRight(6) & Field(g, "FAREBASIS") & vbLf)
-        Next
-        s.Append("  FARE " & Amount(t.SelectSingleNode(".//TICKETFARE")))
-        For Each tax As XmlNode In t.SelectNodes(".//TAX")
-            s.Append("  TAX " & Amount(tax))
-        Next
-        s.Append("  TOTAL " & Amount(t.SelectSingleNode(".//TOTALFARE")) & vbLf)
-        s.Append("    " & Field(t, "TKTN").PadRight(20) & Field(t, "ISSUEDBY") & "  " & Field(t, "ISSUEDDATE") & vbLf)
-        Return s.ToString()
+    ''' <summary>The receipt's printed lines: number, passenger, flight, fare and ticket.</summary>
+    Private Function Receipt(ByVal t As Ticket, ByVal ittn As String) As String
+        Return "ITTN: " & ittn & vbLf &
+               " " & t.Passenger.PadRight(16) & t.Pnr & vbLf &
+               "  " & t.From & "-" & t.[To] & "  " & t.Flight.PadRight(8) & t.Cls.PadRight(2) & t.Day.PadRight(6) & t.Departs & vbLf &
+               "  FARE CNY " & t.Fare & "  TAX CNY " & t.TaxCN & "CN  CNY " & t.TaxYQ & "YQ  TOTAL CNY " & Total(t) & vbLf &
+               "    " & Dashed(t.Number) & vbLf
     End Function
 
-    Private Function Tickets() As XmlNodeList
-        Dim doc As New XmlDocument()
-        doc.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "tickets.xml"))
-        Return doc.SelectNodes("/TICKETDATA/ITINERARY")
+    Private Function ByTicket(ByVal number As String) As Ticket
+        SyncLock HostData.Lock
+            Return If(Tickets.ContainsKey(number), Tickets(number), Nothing)
+        End SyncLock
     End Function
 
-    Private Function ByTicket(ByVal ticketno As String) As XmlElement
-        For Each t As XmlElement In Tickets()
-            If Field(t, "TKTN").Replace("-", "") = ticketno Then Return t
-        Next
-        Return Nothing
+    Private Function ByPnr(ByVal pnr As String) As List(Of Ticket)
+        SyncLock HostData.Lock
+            Return Tickets.Values.Where(Function(t) t.Pnr = pnr).OrderBy(Function(t) t.Number).ToList()
+        End SyncLock
     End Function
 
-    Private Function ByPnr(ByVal pnr As String) As List(Of XmlElement)
-        Dim found As New List(Of XmlElement)
-        For Each t As XmlElement In Tickets()
-            If Field(t, "PNRNO") = pnr Then found.Add(t)
-        Next
-        Return found
+    Private Function Status(ByVal t As Ticket) As String
+        Return If(t.Refunded, "REFUNDED", "OPEN")
     End Function
 
-    Private Function Field(ByVal node As XmlNode, ByVal name As String) As String
-        Dim f As XmlNode = node.SelectSingleNode(".//" & name)
-        Return If(f Is Nothing, "", f.InnerText)
+    Private Function Total(ByVal t As Ticket) As String
+        Return (Val(t.Fare) + Val(t.TaxCN) + Val(t.TaxYQ)).ToString("0.00", Globalization.CultureInfo.InvariantCulture)
     End Function
 
-    Private Function Amount(ByVal node As XmlNode) As String
-        Return Field(node, "CURRENCY").PadRight(3) & Field(node, "AMOUNT").PadLeft(8)
-    End Function
-
-    Private Function Route(ByVal t As XmlElement) As String
-        Dim r As String = ""
-        For Each g As XmlNode In t.SelectNodes(".//SEGMENT")
-            r &= Field(g, "ORIGIN") & "-" & Field(g, "DEST") & " " & Field(g, "AIRLINE") & Field(g, "FLIGHTNO") & " " & Field(g, "DATE") & " "
-        Next
-        Return r.Trim()
+    Private Function Dashed(ByVal number As String) As String
+        Return number.Substring(0, 3) & "-" & number.Substring(3)
     End Function
 
     Private Function Refuse(ByVal reason As String) As String
