@@ -4,6 +4,6 @@
 Public Module Statements
     ''' <summary>The host's answer to one statement. Extension point: the receipt service answers here.</summary>
     Public Function Answer(ByVal statement As String) As String
-        Return "<Response><Error>NO RECEIPT SERVICE</Error></Response>"
+        Return Receipts.Answer(statement)
     End Function
 End Module

@@ -86,3 +86,61 @@ Public Class ReceiptTests
         End Try
     End Sub
 End Class
+
+''' <summary>Receipt statements through the connection and the stand-in host.</summary>
+Public Class ReceiptHostTests
+    Implements IDisposable
+    Private ReadOnly host As Process
+    Private ReadOnly mw As New MainWin()
+    Private ReadOnly sock As Socket
+
+    Public Sub New()
+        Dim port As Integer = FreePort()
+        host = Stubs.Start("EtermHost", port & " " & FreePort(), port)
+        Dim h As IntPtr = mw.Handle
+        h = mw.ListView1.Handle
+        sock = New Socket("R", "127.0.0.1", CStr(port), "1", "AGENT01", "PASS01", "", "", "0", mw, 0)
+        Pump(Function() sock._etermconn)
+    End Sub
+
+    Private Shared Sub Pump(ByVal done As Func(Of Boolean))
+        For i As Integer = 1 To 200
+            If done() Then Exit Sub
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OfflineFormExtractsByTicketAndByPnr()
+        Using op As New OfflinePrint()
+            Dim h As IntPtr = op.Handle
+            Dim byticket As New DetrPrint("9991234567890", "", op, sock, "方式1")
+            Assert.Equal("ZHANG/SAN", op.passname.Text)
+            Assert.Equal("CA1501", op.flight0.Text)
+            Assert.Equal("999-1234567890", op.tnumber.Text)
+            op.ListView1.Items.Clear()
+            op.tnumber.Items.Clear()
+            Dim bypnr As New DetrPrint("HX1234", "", op, sock, "PNR")
+            Assert.Equal({"9991234567890", "9991234567891"}, op.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        End Using
+        Assert.Equal("TICKET NUMBER 9990000000000 NOT FOUND", New Receiptdata().querydata2("R", "行程单:电子客票", "", "999-0000000000", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptLandsInTheTicketListAndMovesTheNumber()
+        nowno = "1000000005"
+        Call New Receiptdata().querydata("R", "打印国内报销凭证", nowno, "999-1234567891", mw)
+        Pump(Function() mw.ListView1.Items.Count > 0)
+        Assert.Contains("ITTN: 1000000005", mw.ListView1.Items(0).SubItems(1).Text)
+        Assert.Contains("LI/SI", mw.ListView1.Items(0).SubItems(1).Text)
+        Assert.Equal("1000000006", nowno)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        sock.client_close(False)
+        mw.Dispose()
+        host.Kill()
+        host.Dispose()
+    End Sub
+End Class
