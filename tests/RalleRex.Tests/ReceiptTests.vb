@@ -1,0 +1,146 @@
+Imports RalleRex
+
+''' <summary>The 3in1 tab and the offline receipt form: ranges, calculator, DETR parsing, registration.</summary>
+Public Class ReceiptTests
+    ''' <summary>A DETR screen of one ticket, lines ended by CR as the receipt service gives them.</summary>
+    Private Shared ReadOnly Detr As String = Join({
+        "ISSUED BY: AIR CHINA                 ORG/DST: PEK/CAN                 BSP-D",
+        "E/R: NON-END ",
+        "TOUR CODE: ",
+        "PASSENGER: WANG/WU",
+        "EXCH:                               CONJ TKT: ",
+        "O FM:1PEK CA    1301  F 20MAR 0930 OK F          20MAR /20MAR  40K OPEN FOR USE",
+        "     T3-- RL:JQ8T7P  /      1E",
+        "  TO: CAN",
+        "FC: PEK CA CAN 2800.00CNY2800.00END",
+        "FARE:           CNY 2800.00|FOP:CASH",
+        "TAX:            CNY 50.00CN|OI:",
+        "TAX:            CNY110.00YQ|",
+        "TOTAL:          CNY 2960.00|TKTN: 999-1234567890"}, vbCr)
+
+    <Fact>
+    Public Sub ConjunctionRangeListsEachTicket()
+        Assert.Equal({"999-1234567890", "999-1234567891", "999-1234567892"}, GetConTkt("999-1234567890-92").ToArray())
+        ' A smaller end suffix runs into the next block of leading digits.
+        Assert.Equal(5, GetConTkt("999-1234567898/02").Count)
+    End Sub
+
+    <Fact>
+    Public Sub CalculatorAnswersInTheSecondBox()
+        Using mw As New MainWin()
+            mw.cal1.Text = "(1200+50)*2-100/4"
+            Assert.Equal("2475", mw.cal2.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DetrReplyFillsTheOfflineReceiptPanelAndFareEditsTheTotal()
+        Using mw As New MainWin()
+            mw.inidetr(Detr)
+            Assert.Equal("WANG/WU", mw.passname.Text)
+            Assert.Equal("JQ8T7P", mw.pnrno.Text)
+            Assert.Equal("CA1301", mw.flight0.Text)
+            Assert.Equal("2800.00", mw.fare.Text)
+            Assert.Equal("999-1234567890", mw.tnumber.Text)
+            mw.fare.Text = "3000"
+            Assert.Equal("3160.00", mw.ftotal.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfflinePrintFillsItsFieldsFromATicketDisplay()
+        Using op As New OfflinePrint()
+            op.addtktno("999-1234567890", Detr)
+            Assert.Equal("WANG/WU", op.passname.Text)
+            Assert.Equal("JQ8T7P", op.pnrno.Text)
+            Assert.Equal("CA1301", op.flight0.Text)
+            Assert.Equal("50.00", op.atax.Text)
+            Assert.Equal("YQ", op.ftaxtype.Text)
+            Assert.Equal("2960.00", op.ftotal.Text)
+            Assert.Equal("999-1234567890", op.tnumber.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RegistrationCheckRefusesAStoredCode()
+        Dim before As String = redreg()
+        Try
+            Using reg As New RegWin()
+                reg.Show()
+                reg.TextBox2.Text = "0123456789ABCDEF"
+                reg.Button1.PerformClick()
+            End Using
+            Assert.Equal("0123456789ABCDEF", redreg())
+            Using mw As New MainWin()
+                Dim passed As Boolean
+                Try
+                    passed = mw.getreginfo()
+                Catch ex As Exception
+                    ' On Mono the machine's disk query throws: the check ends in its error path.
+                End Try
+                Assert.False(passed)
+                Assert.False(reged)
+            End Using
+        Finally
+            writereg(If(before, ""))
+        End Try
+    End Sub
+End Class
+
+''' <summary>Receipt statements through the connection and the stand-in host.</summary>
+Public Class ReceiptHostTests
+    Implements IDisposable
+    Private ReadOnly host As Process
+    Private ReadOnly mw As New MainWin()
+    Private ReadOnly sock As Socket
+
+    Public Sub New()
+        Dim port As Integer = FreePort()
+        host = Stubs.Start("EtermHost", port & " " & FreePort(), port)
+        Dim h As IntPtr = mw.Handle
+        h = mw.ListView1.Handle
+        sock = New Socket("R", "127.0.0.1", CStr(port), "1", "AGENT01", "PASS01", "", "", "0", mw, 0)
+        Pump(Function() sock._etermconn)
+    End Sub
+
+    Private Shared Sub Pump(ByVal done As Func(Of Boolean))
+        For i As Integer = 1 To 200
+            If done() Then Exit Sub
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OfflineFormExtractsByTicketAndByPnr()
+        Using op As New OfflinePrint()
+            Dim h As IntPtr = op.Handle
+            Dim byticket As New DetrPrint("9991234567890", "", op, sock, "方式1")
+            Assert.Equal("ZHANG/SAN", op.passname.Text)
+            Assert.Equal("CA1501", op.flight0.Text)
+            Assert.Equal("999-1234567890", op.tnumber.Text)
+            op.ListView1.Items.Clear()
+            op.tnumber.Items.Clear()
+            Dim bypnr As New DetrPrint("HX1234", "", op, sock, "PNR")
+            Assert.Equal({"9991234567890", "9991234567891"}, op.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        End Using
+        Assert.Equal("TICKET NUMBER 9990000000000 NOT FOUND", New Receiptdata().querydata2("R", "行程单:电子客票", "", "999-0000000000", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptLandsInTheTicketListAndMovesTheNumber()
+        nowno = "1000000005"
+        Call New Receiptdata().querydata("R", "打印国内报销凭证", nowno, "999-1234567891", mw)
+        Pump(Function() mw.ListView1.Items.Count > 0)
+        Assert.Contains("ITTN: 1000000005", mw.ListView1.Items(0).SubItems(1).Text)
+        Assert.Contains("LI/SI", mw.ListView1.Items(0).SubItems(1).Text)
+        Assert.Equal("1000000006", nowno)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        sock.client_close(False)
+        mw.Dispose()
+        host.Kill()
+        host.Dispose()
+    End Sub
+End Class
