@@ -5,6 +5,9 @@
 Public Class RichtextboxEx
     Inherits RichTextBox
 
+    Private Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private _contentheight As Integer = -1
+
     ''' <summary>
     ''' Puts rtf in at the 0-based character position; the caret ends after it. text is the plain
     ''' form of the same content.
@@ -30,5 +33,34 @@ Public Class RichtextboxEx
         Dim width As Integer = TextRenderer.MeasureText("W", Me.Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPadding).Width
         CreateCaret(Me.Handle, IntPtr.Zero, width, Me.Font.Height)
         ShowCaret(Me.Handle)
+    End Sub
+
+    ''' <summary>
+    ''' Windows' rich edit control reports the size of its content (EN_REQUESTRESIZE) when the box
+    ''' is made and whenever that size changes, and MainWin sizes the box from ContentsResized;
+    ''' Mono's RichTextBox never raises it, so here it is raised from the same events: the height
+    ''' reaches the bottom of the last line.
+    ''' </summary>
+    Private Sub ReportContents()
+        If Not OnMono OrElse Not IsHandleCreated Then Return
+        Dim height As Integer = GetPositionFromCharIndex(TextLength).Y + Font.Height
+        If height = _contentheight Then Return
+        _contentheight = height
+        OnContentsResized(New ContentsResizedEventArgs(New Rectangle(0, 0, Width, height)))
+    End Sub
+
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        ReportContents()
+    End Sub
+
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        ReportContents()
+    End Sub
+
+    Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
+        MyBase.OnFontChanged(e)
+        ReportContents()
     End Sub
 End Class
