@@ -16,7 +16,9 @@ Module Module1
     Public Const OPEN_EXISTING As Int32 = 3
     Public Const MB_USEGLYPHCHARS As Integer = 4
 
-    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As Object) As Integer
+    ' The one caller sends WM_CHAR with lParam 0. lParam is a plain Integer because Mono cannot marshal
+    ' an Object (a VARIANT).
+    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As IntPtr
 
     <DllImport("user32.dll", EntryPoint:="CreateCaret", CharSet:=CharSet.Auto, SetLastError:=True)>

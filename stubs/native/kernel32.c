@@ -12,6 +12,7 @@
 
 typedef struct _Mono Mono;
 extern Mono *mono_get_root_domain(void);
+extern Mono *mono_domain_get(void);
 extern Mono *mono_thread_attach(Mono *domain);
 extern Mono *mono_get_corlib(void);
 extern Mono *mono_class_from_name(Mono *image, const char *space, const char *name);
@@ -128,12 +129,13 @@ intptr_t CreateFileA(const char *name, uint32_t access, uint32_t share, intptr_t
     else
         snprintf(path, sizeof path, "%s", name);
 
-    mono_thread_attach(mono_get_root_domain());
+    if (!mono_domain_get())
+        mono_thread_attach(mono_get_root_domain());
     klass = mono_class_from_name(mono_get_corlib(), "System.IO", "MonoIO");
     desc = mono_method_desc_new(":Open(string,System.IO.FileMode,System.IO.FileAccess,System.IO.FileShare,System.IO.FileOptions,System.IO.MonoIOError&)", 1);
     if (!klass || !desc || !(method = mono_method_desc_search_in_class(desc, klass)))
         return -1;
-    args[0] = mono_string_new(mono_get_root_domain(), path);
+    args[0] = mono_string_new(mono_domain_get(), path);
     args[1] = &mode;
     args[2] = &fileaccess;
     args[3] = &fileshare;

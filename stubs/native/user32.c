@@ -9,6 +9,7 @@
 
 typedef struct _Mono Mono;
 extern Mono *mono_get_root_domain(void);
+extern Mono *mono_domain_get(void);
 extern Mono *mono_thread_attach(Mono *domain);
 extern Mono *mono_image_loaded(const char *name);
 extern Mono *mono_class_from_name(Mono *image, const char *space, const char *name);
@@ -24,6 +25,9 @@ extern Mono *mono_object_isinst(Mono *obj, Mono *klass);
 extern void *mono_object_unbox(Mono *obj);
 extern Mono *mono_string_new(Mono *domain, const char *text);
 
+#define WM_KEYDOWN 0x0100
+#define WM_CHAR 0x0102
+#define VK_RETURN 0x0D
 #define WM_CLEAR 0x0303
 #define EM_GETFIRSTVISIBLELINE 0x00CE
 #define GWL_STYLE (-16)
@@ -37,10 +41,18 @@ typedef struct { int32_t x, y; } POINT;
 /* The caret position last set, for GetCaretPos when the window layer has no caret. */
 static POINT caret_pos;
 
+/* The calling thread's domain: the calls come from managed code, whose objects live there. */
+static Mono *domain(void)
+{
+    if (!mono_domain_get())
+        mono_thread_attach(mono_get_root_domain());
+    return mono_domain_get();
+}
+
 static Mono *swf(const char *name)
 {
     Mono *image;
-    mono_thread_attach(mono_get_root_domain());
+    domain();
     image = mono_image_loaded("System.Windows.Forms");
     return image ? mono_class_from_name(image, "System.Windows.Forms", name) : 0;
 }
@@ -91,7 +103,7 @@ static intptr_t send(intptr_t hwnd, uint32_t msg, intptr_t wparam, intptr_t lpar
     case WM_CLEAR:
         /* Deletes the selection of an edit box. */
         if ((tb = control(hwnd, "TextBoxBase")) != 0) {
-            args[0] = mono_string_new(mono_get_root_domain(), "");
+            args[0] = mono_string_new(domain(), "");
             call(swf("TextBoxBase"), "set_SelectedText", 1, tb, args);
         }
         return 0;
@@ -117,6 +129,12 @@ static intptr_t send(intptr_t hwnd, uint32_t msg, intptr_t wparam, intptr_t lpar
     args[2] = &w;
     args[3] = &l;
     box = call(swf("XplatUI"), "SendMessage", 4, 0, args);
+    if (msg == WM_KEYDOWN && w == VK_RETURN) {
+        /* Enter, as typing it does: the key, then the line break that it types (the rich edit
+         * control breaks the line on the key itself). */
+        msg32 = WM_CHAR;
+        call(swf("XplatUI"), "SendMessage", 4, 0, args);
+    }
     return box ? *(intptr_t *)mono_object_unbox(box) : 0;
 }
 
@@ -184,7 +202,7 @@ static Mono *x11caret(Mono **klass)
     *klass = swf("CaretStruct");
     if (!x11 || !*klass || !(field = mono_class_get_field_from_name(x11, "Caret")))
         return 0;
-    return mono_field_get_value_object(mono_get_root_domain(), field, 0);
+    return mono_field_get_value_object(domain(), field, 0);
 }
 
 int32_t SetCaretPos(int32_t x, int32_t y)
