@@ -28,7 +28,9 @@ Public Class SplitContainerEx
             If value = _shouqi Then Return
             _shouqi = value
             If value Then
-                _opensize = FoldingSize()
+                ' Folded while the form is still being built (the designer's setting), the panel has
+                ' no size of its own to come back to.
+                If IsHandleCreated Then _opensize = FoldingSize()
                 SetFoldingSize(SplitterMinvalue)
             Else
                 ' The panel gets back the size it had before folding; one that was folded from the
