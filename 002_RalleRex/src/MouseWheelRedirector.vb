@@ -32,11 +32,9 @@ Public Class MouseWheelRedirector
                 Dim panel As ScrollableControl = TryCast(c, ScrollableControl)
                 If panel Is Nothing OrElse Not panel.Visible OrElse Not panel.RectangleToScreen(panel.ClientRectangle).Contains(Control.MousePosition) Then Continue For
                 ' The high word of wParam is the wheel distance, 120 per notch, positive away from
-                ' the user; each notch scrolls by SystemInformation.MouseWheelScrollLines lines.
+                ' the user; a scrolling panel moves by that many pixels, as WinForms' own does.
                 Dim delta As Integer = CInt((m.WParam.ToInt64() << 32) >> 48)
-                Dim lines As Integer = Math.Max(1, SystemInformation.MouseWheelScrollLines)
-                Dim y As Integer = -panel.AutoScrollPosition.Y - delta * lines * panel.Font.Height \ 120
-                panel.AutoScrollPosition = New Point(-panel.AutoScrollPosition.X, Math.Max(0, y))
+                panel.AutoScrollPosition = New Point(-panel.AutoScrollPosition.X, Math.Max(0, -panel.AutoScrollPosition.Y - delta))
                 Return True
             Next
         End SyncLock

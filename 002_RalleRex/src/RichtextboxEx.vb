@@ -39,11 +39,11 @@ Public Class RichtextboxEx
     ''' Windows' rich edit control reports the size of its content (EN_REQUESTRESIZE) when the box
     ''' is made and whenever that size changes, and MainWin sizes the box from ContentsResized;
     ''' Mono's RichTextBox never raises it, so here it is raised from the same events: the height
-    ''' reaches the bottom of the last line.
+    ''' runs from the top of the first line to the bottom of the last, however the box is scrolled.
     ''' </summary>
     Private Sub ReportContents()
         If Not OnMono OrElse Not IsHandleCreated Then Return
-        Dim height As Integer = GetPositionFromCharIndex(TextLength).Y + Font.Height
+        Dim height As Integer = GetPositionFromCharIndex(TextLength).Y - GetPositionFromCharIndex(0).Y + Font.Height
         If height = _contentheight Then Return
         _contentheight = height
         OnContentsResized(New ContentsResizedEventArgs(New Rectangle(0, 0, Width, height)))
