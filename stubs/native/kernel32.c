@@ -18,6 +18,7 @@ extern Mono *mono_get_corlib(void);
 extern Mono *mono_class_from_name(Mono *image, const char *space, const char *name);
 extern Mono *mono_method_desc_new(const char *desc, int include_namespace);
 extern Mono *mono_method_desc_search_in_class(Mono *desc, Mono *klass);
+extern void mono_method_desc_free(Mono *desc);
 extern Mono *mono_runtime_invoke(Mono *method, void *obj, void **params, Mono **exc);
 extern void *mono_object_unbox(Mono *obj);
 extern Mono *mono_string_new(Mono *domain, const char *text);
@@ -133,7 +134,10 @@ intptr_t CreateFileA(const char *name, uint32_t access, uint32_t share, intptr_t
         mono_thread_attach(mono_get_root_domain());
     klass = mono_class_from_name(mono_get_corlib(), "System.IO", "MonoIO");
     desc = mono_method_desc_new(":Open(string,System.IO.FileMode,System.IO.FileAccess,System.IO.FileShare,System.IO.FileOptions,System.IO.MonoIOError&)", 1);
-    if (!klass || !desc || !(method = mono_method_desc_search_in_class(desc, klass)))
+    method = klass && desc ? mono_method_desc_search_in_class(desc, klass) : 0;
+    if (desc)
+        mono_method_desc_free(desc);
+    if (!method)
         return -1;
     args[0] = mono_string_new(mono_domain_get(), path);
     args[1] = &mode;
