@@ -28,7 +28,7 @@ Public Module AppFolder
         ' What a fresh process has.
         RalleRex.Module1.NowMainWin = Nothing
         RalleRex.Module1.iddata = New Data.DataSet
-        Dim t As New Thread(Sub() RalleRex.Module1.Main(args))
+        Dim t As New Thread(Sub() RalleRex.Module1.Main(args)) With {.IsBackground = True}
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
         For i As Integer = 1 To 300

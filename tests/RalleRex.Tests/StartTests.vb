@@ -8,6 +8,12 @@ Public Class StartTests
     Private ReadOnly dir As String = AppFolder.Make()
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' A test that failed may have left the window open.
+        Dim w As MainWin = Module1.NowMainWin
+        Try
+            If w IsNot Nothing AndAlso w.IsHandleCreated AndAlso Not w.IsDisposed Then w.Invoke(Sub() w.Close())
+        Catch ex As Exception
+        End Try
         Directory.Delete(dir, True)
     End Sub
 
