@@ -8,7 +8,7 @@ Public Class SocketTests
 
     Private ReadOnly _port As Integer = FreePort()
     Private ReadOnly _tlsport As Integer = FreePort()
-    Private ReadOnly _host As Process = Start("EtermHost", _port & " " & _tlsport, _port)
+    Private ReadOnly _host As Process = Stubs.Start("EtermHost", _port & " " & _tlsport, _port)
     Private ReadOnly _mw As New MainWin
 
     Public Sub Dispose() Implements IDisposable.Dispose
