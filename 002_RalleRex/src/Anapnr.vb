@@ -15,13 +15,12 @@ Public Class Anapnr
         _timesum = 0                '_timesum对象可以这最开始的时候设置成时间，也可以双 "+" 计数
         rtsub = New rtpnra(AddressOf rtpnr)
         ' BeginInvoke runs the send on a thread-pool thread, so the constructor returns without
-        ' waiting on the connection.
-        iasync = rtsub.BeginInvoke(_pnrno, Nothing, Nothing)
+        ' waiting on the connection; the completion callback ends the call once rtpnr returns.
+        iasync = rtsub.BeginInvoke(_pnrno, Sub(ar) rtsub.EndInvoke(ar), Nothing)
     End Sub
     Public Sub rtpnr()
         Debug.WriteLine("_pnrno")
         _bindconfig.sendcmd("rt" + _pnrno, Me)
-        rtsub.EndInvoke(iasync)
     End Sub
     Public Sub checkpnrinfo(ByVal pnrcont As String)
         Debug.WriteLine(pnrcont)

@@ -4,8 +4,8 @@ Partial Public Class MainWin
     Inherits System.Windows.Forms.Form
 
     Dim oldrectangle As Integer
-    Private websend As Hashtable
-    Private airlinewba As ExtendedWebBrowser
+    Private websend As New Hashtable
+    Private airlinewba As New ExtendedWebBrowser
     Private needChangefont As Boolean
     Private Sub GarmetoWeb(ByVal str As String)
         Dim garmetowebapp As New garmetoapi.Qservice

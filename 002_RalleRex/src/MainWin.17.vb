@@ -34,15 +34,33 @@ Partial Public Class MainWin
     Private Sub SetIEHeaderFooter()
     End Sub
 
+    ''' <summary>
+    ''' Queued from a pool thread with a WBA: the browser navigates on the form's thread.
+    ''' </summary>
     Private Sub LoadWebProc(ByVal state As Object)
+        Me.Invoke(New showwebwinaCallBack(AddressOf showwebwina), state)
     End Sub
 
     Private Sub openurlcq(ByVal state As Object)
+        LoadWebProc(state)
     End Sub
 
+    ''' <summary>
+    ''' Queued by showtooltip_efly with the clicked "#ss:" text: the commission rate for the tip.
+    ''' </summary>
     Private Sub GetFlightPrice(ByVal state As Object)
+        GetEflyPolicy(CStr(state))
     End Sub
 
+    ''' <summary>
+    ''' Queued by showtooltip_efly with the clicked "#fd:" text: the airline site's fares for the tip
+    ''' and the side panel. A failed service call leaves the tip as it is.
+    ''' </summary>
     Private Sub GetOfficePrice(ByVal state As Object)
+        Try
+            GarmetoWeb(CStr(state))
+        Catch ex As Exception
+            Debug.WriteLine(ex.Message)
+        End Try
     End Sub
 End Class

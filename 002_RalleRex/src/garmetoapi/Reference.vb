@@ -137,25 +137,74 @@ Namespace garmetoapi
         End Property
     End Class
     
-    'GAP: skeleton, to be written
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.17929"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Web.Services.WebServiceBindingAttribute(Name:="QserviceSoap", [Namespace]:="http://tempuri.org/")>  _
     Partial Public Class Qservice
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+        
+        ''' <summary>
+        ''' The service address is the application setting RalleRex_garmetoapi_Qservice.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New
+            Me.Url = Global.RalleRex.My.MySettings.Default.RalleRex_garmetoapi_Qservice
+        End Sub
+        
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetAirWebprice", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function GetAirWebprice(ByVal str As String) As String
-            Return ""
+            Dim results() As Object = Me.Invoke("GetAirWebprice", New Object() {str})
+            Return CType(results(0),String)
         End Function
     End Class
-
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.17929"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
     Partial Public Class GetCTPFirstCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
+            Me.results = results
         End Sub
+        
+        '''<remarks/>
+        Public ReadOnly Property Result() As String
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),String)
+            End Get
+        End Property
     End Class
-
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.17929"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
     Partial Public Class QeuryQrecordCompletedEventArgs
         Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
         Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
             MyBase.New(exception, cancelled, userState)
+            Me.results = results
         End Sub
+        
+        '''<remarks/>
+        Public ReadOnly Property Result() As String
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),String)
+            End Get
+        End Property
     End Class
     
 End Namespace
