@@ -15,8 +15,9 @@ Public Class Anapnr
         _timesum = 0                '_timesum对象可以这最开始的时候设置成时间，也可以双 "+" 计数
         rtsub = New rtpnra(AddressOf rtpnr)
         ' BeginInvoke runs the send on a thread-pool thread, so the constructor returns without
-        ' waiting on the connection; the completion callback ends the call once rtpnr returns.
-        iasync = rtsub.BeginInvoke(_pnrno, Sub(ar) rtsub.EndInvoke(ar), Nothing)
+        ' waiting on the connection. Nothing waits for the call to end: the reply comes back
+        ' through checkpnrinfo.
+        iasync = rtsub.BeginInvoke(_pnrno, Nothing, Nothing)
     End Sub
     Public Sub rtpnr()
         Debug.WriteLine("_pnrno")

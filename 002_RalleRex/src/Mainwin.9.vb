@@ -22,8 +22,9 @@ Partial Public Class MainWin
         Panel2.Visible = False
 
         ' The tip is shown only while the pointer is the hand cursor, i.e. over a clickable item;
-        ' otherwise it is cleared.
-        If Cursor.Current = Cursors.Hand Then
+        ' otherwise it is cleared. The mouse handlers set that cursor on the text box (Mono's
+        ' Cursor.Current only reports a cursor set through it).
+        If RichtextboxEx1.Cursor = Cursors.Hand Then
 
             '本次点击的内容与上次不同   则获取政策
             If nowclicktext <> oldclicktext And nowclicktext <> "" Then

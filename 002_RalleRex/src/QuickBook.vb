@@ -161,10 +161,11 @@ Public Class QuickBook
         For Each item In ListView1.SelectedItems
             ListView1.Items.Remove(item)
         Next
-        ' The shared list is rebuilt from the remaining rows so it matches what is shown.
+        ' The shared list is rebuilt from the remaining rows so it matches what is shown, with the
+        ' fields joined by "*" as GetCurFltInfo splits them on the next activation.
         flightarrlist.Clear()
         For i = 0 To ListView1.Items.Count - 1
-            flightarrlist.Add("#ss:" + ListView1.Items(i).SubItems(0).Text + " " + ListView1.Items(i).SubItems(1).Text + " " + ListView1.Items(i).SubItems(2).Text + " " + ListView1.Items(i).SubItems(3).Text + " " + ListView1.Items(i).SubItems(4).Text + "#")
+            flightarrlist.Add("#ss:" + ListView1.Items(i).SubItems(0).Text + "*" + ListView1.Items(i).SubItems(1).Text + "*" + ListView1.Items(i).SubItems(2).Text + "*" + ListView1.Items(i).SubItems(3).Text + "*" + ListView1.Items(i).SubItems(4).Text + "#")
         Next
 
     End Sub
