@@ -93,7 +93,8 @@ Partial Public Class MainWin
                 wb1.DocumentText = "正在打开网页,请稍候!"
                 wb1.Focus()
                 wb1.Visible = True
-                AddHandler wb1.Document.Window.Error, AddressOf Window_Error
+                ' Mono's browser has no engine, so there is no Document whose script errors to catch.
+                If wb1.Document IsNot Nothing Then AddHandler wb1.Document.Window.Error, AddressOf Window_Error
                 AddHandler wb1.DocumentCompleted, AddressOf Document_Compelte
                 AddHandler wb1.Navigating, AddressOf wb_navigating
                 AddHandler wb1.NewWindowWithTaget, AddressOf wb_newindowswithtage
