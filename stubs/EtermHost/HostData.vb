@@ -4,6 +4,7 @@
 Public Class Flight
     Public Pair, Number, Departs, Arrives, Plane As String
     Public Classes As New List(Of String)     ' class letter and seat status, e.g. "YA", "B5", "LQ"
+    Public Terminals As String = "----"       ' departure and arrival terminal, e.g. "T3T2"; "--" for none
 
     ''' <summary>The seat status of a class ("A", "5", "Q"...), or "" when the flight has no such class.</summary>
     Public Function Seats(ByVal cls As String) As String
@@ -56,6 +57,10 @@ Public Module HostData
                     Dim fl As New Flight With {.Pair = f(1), .Number = f(2), .Departs = f(3), .Arrives = f(4), .Plane = f(5)}
                     fl.Classes.AddRange(f.Skip(6))
                     Flights.Add(fl)
+                Case "TERMINAL"
+                    For Each fl As Flight In Flights.FindAll(Function(x) x.Number = f(1))
+                        fl.Terminals = f(2) & f(3)
+                    Next
                 Case "TICKET"
                     Tickets(f(1)) = New Ticket With {.Number = f(1), .Pnr = f(2), .Passenger = f(3), .Flight = f(4), .Cls = f(5), .Day = f(6), .From = f(7), .[To] = f(8), .Departs = f(9), .Fare = f(10), .TaxCN = f(11), .TaxYQ = f(12)}
                 Case "PNR"

@@ -255,7 +255,7 @@ Public Class Session
         If names <> "" Then lines.Add(" " & names & b.Code)
         For Each s As Segment In b.Segments
             n += 1
-            lines.Add(CStr(n).PadLeft(2) & ".  " & s.Flight.Number.PadRight(6) & " " & s.Cls & "   " & s.Day.ToString("ddd", Globalization.CultureInfo.InvariantCulture).Substring(0, 2).ToUpperInvariant() & DayText(s.Day) & "  " & s.Flight.Pair & " " & s.Status & s.Count & "   " & s.Flight.Departs & " " & s.Flight.Arrives & "          E")
+            lines.Add(CStr(n).PadLeft(2) & ".  " & s.Flight.Number.PadRight(6) & " " & s.Cls & "   " & s.Day.ToString("ddd", Globalization.CultureInfo.InvariantCulture).Substring(0, 2).ToUpperInvariant() & DayText(s.Day) & "  " & s.Flight.Pair & " " & s.Status & s.Count & "   " & s.Flight.Departs & " " & s.Flight.Arrives & "          E " & s.Flight.Terminals)
         Next
         For Each e As String In b.Elements
             n += 1
