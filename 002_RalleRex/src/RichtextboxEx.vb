@@ -53,14 +53,58 @@ Public Class RichtextboxEx
                 MyBase.SelectedRtf = value
                 Return
             End If
-            ' Windows leaves the caret after the inserted text; Mono leaves it short.
+            ' Windows gives a fragment without font and colour tables the format set at the caret,
+            ' and leaves the caret after it; Mono gives it the defaults and leaves the caret short.
             Dim start As Integer = SelectionStart
             Dim rest As Integer = TextLength - SelectionLength
+            Dim pending As Boolean = (start = _pendingat And TextLength = _pendinglength)
             MyBase.SelectedRtf = Hide(value)
             Dim length As Integer = TextLength - rest
+            If pending And InStr(value, "\fonttbl") = 0 And InStr(value, "\colortbl") = 0 Then
+                [Select](start, length)
+                If _pendingfont IsNot Nothing Then MyBase.SelectionFont = _pendingfont
+                If Not _pendingcolor.IsEmpty Then MyBase.SelectionColor = _pendingcolor
+            End If
             [Select](start + length, 0)
         End Set
     End Property
+
+    ' The font and colour set at the caret with nothing selected, which Mono does not report back.
+    Private _pendingat As Integer = -1
+    Private _pendinglength As Integer
+    Private _pendingfont As Font
+    Private _pendingcolor As Color
+
+    Public Shadows Property SelectionFont() As Font
+        Get
+            Return MyBase.SelectionFont
+        End Get
+        Set(ByVal value As Font)
+            MyBase.SelectionFont = value
+            If Pend() Then _pendingfont = value
+        End Set
+    End Property
+
+    Public Shadows Property SelectionColor() As Color
+        Get
+            Return MyBase.SelectionColor
+        End Get
+        Set(ByVal value As Color)
+            MyBase.SelectionColor = value
+            If Pend() Then _pendingcolor = value
+        End Set
+    End Property
+
+    Private Function Pend() As Boolean
+        If SelectionLength > 0 Then Return False
+        If SelectionStart <> _pendingat Or TextLength <> _pendinglength Then
+            _pendingat = SelectionStart
+            _pendinglength = TextLength
+            _pendingfont = Nothing
+            _pendingcolor = Color.Empty
+        End If
+        Return True
+    End Function
 
     Public Shadows Property Rtf() As String
         Get
