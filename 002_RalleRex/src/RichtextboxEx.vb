@@ -95,6 +95,19 @@ Public Class RichtextboxEx
         End Set
     End Property
 
+    ' Mono gives appended text the format set at the caret, but not after hidden text.
+    Public Shadows Sub AppendText(ByVal text As String)
+        Dim start As Integer = TextLength
+        Dim pending As Boolean = OnMono And start = _pendingat And start = _pendinglength And SelectionStart = start And SelectionLength = 0
+        MyBase.AppendText(text)
+        If pending Then
+            [Select](start, TextLength - start)
+            If _pendingfont IsNot Nothing Then MyBase.SelectionFont = _pendingfont
+            If Not _pendingcolor.IsEmpty Then MyBase.SelectionColor = _pendingcolor
+            [Select](TextLength, 0)
+        End If
+    End Sub
+
     Private Function Pend() As Boolean
         If SelectionLength > 0 Then Return False
         If SelectionStart <> _pendingat Or TextLength <> _pendinglength Then
