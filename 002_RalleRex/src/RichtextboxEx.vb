@@ -1,20 +1,37 @@
-Imports System.Text
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' The terminal box: a RichTextBox that inserts RTF at a character position, inserts a token with
 ''' its command hidden behind it, and draws the caret one character wide.
+''' Where Mono's RichTextBox differs from RichEdit on Windows in what the terminal's formatting relies
+''' on, this box does as RichEdit does: its RTF has CR LF line ends, setting it adds no line at the
+''' end, it reports the size of its content, ForeColor colours all its text,
+''' RTF put in without a colour or font table takes the colour and font given to the selection, line
+''' breaks after RTF put in stay, hidden text (\v ... \v0: the #ss:/#fd:/#cmd: links behind the
+''' tokens) is kept, and characters beyond ASCII in RTF reach the box.
 ''' </summary>
 Public Class RichtextboxEx
     Inherits RichTextBox
 
     ''' <summary>
     ''' Puts rtf in at the 0-based character position; the caret ends after it. text is the plain
-    ''' form of the same content.
+    ''' form of the same content: what the RTF holds beyond it is left out (the closing paragraph
+    ''' mark that a RichTextBox writes, and on Mono one more for each time the caller's box had its
+    ''' Rtf set). The text takes the box's text colour, which the caller's RTF carries on Windows
+    ''' (Mono writes no colour for a box's ForeColor).
     ''' </summary>
     Public Sub InsertRtf(ByVal text As String, ByVal rtf As String, ByVal position As Integer)
+        Dim before As Integer = Me.TextLength
         Me.Select(position, 0)
         Me.SelectedRtf = rtf
+        Dim after As Integer = position + Me.TextLength - before
+        Dim length As Integer = Replace(text, vbCrLf, vbLf).Length
+        If after > position + length Then
+            Me.Select(position + length, after - position - length)
+            Me.SelectedText = ""
+            after = position + length
+        End If
+        Me.Select(position, after - position)
+        Me.SelectionColor = Me.ForeColor
+        Me.Select(after, 0)
     End Sub
 
     ''' <summary>
@@ -34,99 +51,112 @@ Public Class RichtextboxEx
         CreateCaret(Me.Handle, IntPtr.Zero, width, Me.Font.Height)
         ShowCaret(Me.Handle)
     End Sub
-    ' ---- Hidden text (\v ... \v0) under Mono ----
-    ' Windows keeps RTF hidden text in the box: not drawn, yet in Text and in the character
-    ' positions, where the click handlers find the #ss:/#fd:/#cmd: links behind the tokens. Mono's
-    ' RTF reader drops it. There each hidden character is kept as a Unicode tag character (U+E0000 +
-    ' the character), which Mono draws as nothing; the RTF gives them back as \v ... \v0, and Text
-    ' as the characters. A tag character takes two positions, so Text shows a hidden run of n
-    ' characters as n zero-width spaces and then the n characters.
 
-    Private Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
-
-    Public Shadows Property SelectedRtf() As String
+    Public Shadows Property Rtf As String
         Get
-            Return Unhide(MyBase.SelectedRtf)
+            Return Unhide(Windowslines(MyBase.Rtf))
         End Get
         Set(ByVal value As String)
-            If Not OnMono Then
-                MyBase.SelectedRtf = value
-                Return
+            MyBase.Rtf = Escaped(Hide(value))
+            ' RichEdit takes the last paragraph mark as the end of the text; Mono makes a line of it.
+            If System.Text.RegularExpressions.Regex.IsMatch(value, "\\par\s*}\s*$") And Me.Text.EndsWith(vbLf) Then
+                Me.Select(Me.TextLength - 1, 1)
+                Me.SelectedText = ""
             End If
-            ' Windows gives a fragment without font and colour tables the format set at the caret,
-            ' and leaves the caret after it; Mono gives it the defaults and leaves the caret short.
-            Dim start As Integer = SelectionStart
-            Dim rest As Integer = TextLength - SelectionLength
-            Dim pending As Boolean = (start = _pendingat And TextLength = _pendinglength)
-            MyBase.SelectedRtf = Hide(value)
-            Dim length As Integer = TextLength - rest
-            If pending And InStr(value, "\fonttbl") = 0 And InStr(value, "\colortbl") = 0 Then
-                [Select](start, length)
-                If _pendingfont IsNot Nothing Then MyBase.SelectionFont = _pendingfont
-                If Not _pendingcolor.IsEmpty Then MyBase.SelectionColor = _pendingcolor
-            End If
-            [Select](start + length, 0)
         End Set
     End Property
 
-    ' The font and colour set at the caret with nothing selected, which Mono does not report back.
-    Private _pendingat As Integer = -1
-    Private _pendinglength As Integer
-    Private _pendingfont As Font
-    Private _pendingcolor As Color
-
-    Public Shadows Property SelectionFont() As Font
+    Public Shadows Property SelectedRtf As String
         Get
-            Return MyBase.SelectionFont
+            Return Unhide(Windowslines(MyBase.SelectedRtf))
         End Get
-        Set(ByVal value As Font)
-            MyBase.SelectionFont = value
-            If Pend() Then _pendingfont = value
+        Set(ByVal value As String)
+            Dim start As Integer = Me.SelectionStart
+            Dim rest As Integer = Me.TextLength - Me.SelectionLength
+            Dim breaks As Integer = Lines(Me.Text) - Lines(Me.SelectedText) + System.Text.RegularExpressions.Regex.Matches(value, "\\par(?![a-z])").Count
+            MyBase.SelectedRtf = Escaped(Hide(value))
+            Dim after As Integer = start + Me.TextLength - rest
+            If Lines(Me.Text) < breaks And after < Me.TextLength Then
+                ' Mono drops the line break that follows where paragraphs are put in.
+                after += 1
+                Me.Select(after, 0)
+                MyBase.SelectedText = vbLf
+            End If
+            Me.Select(start, after - start)
+            If InStr(value, "\colortbl") = 0 Then MyBase.SelectionColor = _color
+            If InStr(value, "\fonttbl") = 0 And _font IsNot Nothing Then MyBase.SelectionFont = _font
+            Me.Select(after, 0)
+            _hiddenend = OnMono And after = Me.TextLength And Hide(value) <> value
         End Set
     End Property
 
-    Public Shadows Property SelectionColor() As Color
+    ' The colour and font last given to the selection, which RTF without its own takes (Mono's
+    ' SelectionColor and SelectionFont do not read back what was set for an empty selection).
+    Private _color As Color = Color.Black
+    Private _font As Font
+
+    Public Shadows Property SelectionColor As Color
         Get
             Return MyBase.SelectionColor
         End Get
         Set(ByVal value As Color)
             MyBase.SelectionColor = value
-            If Pend() Then _pendingcolor = value
+            _color = value
         End Set
     End Property
 
-    ' Mono gives appended text the format set at the caret, but not after hidden text.
-    Public Shadows Sub AppendText(ByVal text As String)
-        Dim start As Integer = TextLength
-        Dim pending As Boolean = OnMono And start = _pendingat And start = _pendinglength And SelectionStart = start And SelectionLength = 0
-        MyBase.AppendText(text)
-        If pending Then
-            [Select](start, TextLength - start)
-            If _pendingfont IsNot Nothing Then MyBase.SelectionFont = _pendingfont
-            If Not _pendingcolor.IsEmpty Then MyBase.SelectionColor = _pendingcolor
-            [Select](TextLength, 0)
+    Public Shadows Property SelectionFont As Font
+        Get
+            Return MyBase.SelectionFont
+        End Get
+        Set(ByVal value As Font)
+            MyBase.SelectionFont = value
+            _font = value
+        End Set
+    End Property
+
+    Public Overrides Property ForeColor As Color
+        Get
+            Return MyBase.ForeColor
+        End Get
+        Set(ByVal value As Color)
+            MyBase.ForeColor = value
+            Dim start As Integer = Me.SelectionStart
+            Dim length As Integer = Me.SelectionLength
+            Me.SelectAll()
+            Me.SelectionColor = value
+            Me.Select(start, length)
+            Me.SelectionColor = value
+        End Set
+    End Property
+
+    ''' <summary>Saves the box; as RTF, in the form its Rtf gives (Mono's own file would not read back).</summary>
+    Public Shadows Sub SaveFile(ByVal path As String, ByVal fileType As RichTextBoxStreamType)
+        If fileType = RichTextBoxStreamType.RichText Then
+            IO.File.WriteAllText(path, Me.Rtf)
+        Else
+            MyBase.SaveFile(path, fileType)
         End If
     End Sub
 
-    Private Function Pend() As Boolean
-        If SelectionLength > 0 Then Return False
-        If SelectionStart <> _pendingat Or TextLength <> _pendinglength Then
-            _pendingat = SelectionStart
-            _pendinglength = TextLength
-            _pendingfont = Nothing
-            _pendingcolor = Color.Empty
+    Public Shadows Sub LoadFile(ByVal path As String, ByVal fileType As RichTextBoxStreamType)
+        If fileType = RichTextBoxStreamType.RichText Then
+            Me.Rtf = IO.File.ReadAllText(path)
+        Else
+            MyBase.LoadFile(path, fileType)
         End If
-        Return True
-    End Function
+    End Sub
 
-    Public Shadows Property Rtf() As String
-        Get
-            Return Unhide(MyBase.Rtf)
-        End Get
-        Set(ByVal value As String)
-            MyBase.Rtf = Hide(value)
-        End Set
-    End Property
+    ' ---- Hidden text under Mono ----
+    ' RichEdit keeps hidden text in the box: not drawn, yet in Text and in the character positions,
+    ' where the click handlers find the links. Mono's RTF reader drops it. There each hidden
+    ' character is kept as a Unicode tag character (U+E0000 + the character), which Mono draws as
+    ' nothing; the RTF gives them back as \v ... \v0, and Text as the characters. A tag character
+    ' takes two positions, so Text shows a hidden run of n characters as n zero-width spaces and
+    ' then the n characters.
+
+    Private Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private _hiddenend As Boolean
 
     Public Overrides Property Text() As String
         Get
@@ -147,50 +177,42 @@ Public Class RichtextboxEx
     End Property
 
     ''' <summary>
-    ''' MainWin saves the screen at close and loads it at connect as RTF, hidden text included.
+    ''' Mono gives appended text the colour and font set at the caret, but not right after hidden
+    ''' text: there they are given here.
     ''' </summary>
-    Public Shadows Sub SaveFile(ByVal path As String, ByVal fileType As RichTextBoxStreamType)
-        If OnMono And fileType = RichTextBoxStreamType.RichText Then
-            IO.File.WriteAllText(path, Rtf)
-        Else
-            MyBase.SaveFile(path, fileType)
-        End If
-    End Sub
-
-    Public Shadows Sub LoadFile(ByVal path As String, ByVal fileType As RichTextBoxStreamType)
-        If OnMono And fileType = RichTextBoxStreamType.RichText Then
-            Rtf = IO.File.ReadAllText(path)
-        Else
-            MyBase.LoadFile(path, fileType)
+    Public Shadows Sub AppendText(ByVal text As String)
+        Dim start As Integer = Me.TextLength
+        Dim hidden As Boolean = _hiddenend And Me.SelectionStart = start
+        _hiddenend = False
+        MyBase.AppendText(text)
+        If hidden Then
+            Me.Select(start, Me.TextLength - start)
+            MyBase.SelectionColor = _color
+            If _font IsNot Nothing Then MyBase.SelectionFont = _font
+            Me.Select(Me.TextLength, 0)
         End If
     End Sub
 
     ' "\v text\v0": the text's characters as tag characters, in \u escapes (surrogate pairs).
     Private Shared Function Hide(ByVal rtf As String) As String
         If Not OnMono OrElse rtf Is Nothing Then Return rtf
-        Return Regex.Replace(rtf, "\\v(?![a-z0-9]) ?(.*?)\\v0(?![0-9]) ?",
-            Function(m As Match)
-                Dim sb As New StringBuilder()
-                For Each c As Char In Regex.Replace(m.Groups(1).Value, "\\([\\{}])", "$1")
+        Return System.Text.RegularExpressions.Regex.Replace(rtf, "\\v(?![a-z0-9]) ?(.*?)\\v0(?![0-9]) ?",
+            Function(m)
+                Dim sb As New System.Text.StringBuilder()
+                For Each c As Char In System.Text.RegularExpressions.Regex.Replace(m.Groups(1).Value, "\\([\\{}])", "$1")
                     If AscW(c) < 128 Then sb.Append("\u-9408?\u" & (AscW(c) - &H2400) & "?") Else sb.Append(c)
                 Next
                 Return sb.ToString()
-            End Function, RegexOptions.Singleline)
+            End Function, System.Text.RegularExpressions.RegexOptions.Singleline)
     End Function
 
-    ' Mono writes a character above FF as \'XXXX, which RTF readers do not take: those become \u
-    ' escapes, and runs of tag characters "\v text\v0 " again.
+    ' Runs of tag characters (as Windowslines writes them) as "\v text\v0 " again.
     Private Shared Function Unhide(ByVal rtf As String) As String
         If Not OnMono OrElse rtf Is Nothing Then Return rtf
-        rtf = Regex.Replace(rtf, "\\'([0-9A-F]{4})",
-            Function(m As Match)
-                Dim code As Integer = Convert.ToInt32(m.Groups(1).Value, 16)
-                Return "\u" & If(code > 32767, code - 65536, code) & "?"
-            End Function)
-        Return Regex.Replace(rtf, "(?:\\u-9408\?\\u-(9[0-2]\d\d)\?)+",
-            Function(m As Match)
-                Dim sb As New StringBuilder("\v ")
-                For Each c As Capture In m.Groups(1).Captures
+        Return System.Text.RegularExpressions.Regex.Replace(rtf, "(?:\\u-9408\?\\u-(9[0-2]\d\d)\?)+",
+            Function(m)
+                Dim sb As New System.Text.StringBuilder("\v ")
+                For Each c As System.Text.RegularExpressions.Capture In m.Groups(1).Captures
                     Dim ch As Char = ChrW(&H2400 - CInt(c.Value))
                     If ch = "\"c Or ch = "{"c Or ch = "}"c Then sb.Append("\")
                     sb.Append(ch)
@@ -202,13 +224,58 @@ Public Class RichtextboxEx
     ' Each run of tag characters (two positions each) as zero-width spaces and then its characters.
     Private Shared Function Reveal(ByVal text As String) As String
         If text Is Nothing OrElse text.IndexOf(ChrW(&HDB40)) < 0 Then Return text
-        Return Regex.Replace(text, "(?:\uDB40[\uDC00-\uDC7F])+",
-            Function(m As Match)
-                Dim sb As New StringBuilder(New String(ChrW(&H200B), m.Length \ 2))
+        Return System.Text.RegularExpressions.Regex.Replace(text, "(?:\uDB40[\uDC00-\uDC7F])+",
+            Function(m)
+                Dim sb As New System.Text.StringBuilder(New String(ChrW(&H200B), m.Length \ 2))
                 For i As Integer = 1 To m.Length - 1 Step 2
                     sb.Append(ChrW(AscW(m.Value(i)) - &HDC00))
                 Next
                 Return sb.ToString()
             End Function)
+    End Function
+
+    ''' <summary>
+    ''' RichEdit reports the size of its content after each change (ContentsResized), by which the
+    ''' terminal sizes this box; Mono does not.
+    ''' </summary>
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        Dim height As Integer = Me.GetPositionFromCharIndex(Me.TextLength).Y + Me.Font.Height
+        If height <> _contentheight Then
+            _contentheight = height
+            OnContentsResized(New ContentsResizedEventArgs(New Rectangle(0, 0, Me.Width, height)))
+        End If
+    End Sub
+    Private _contentheight As Integer
+
+    ''' <summary>
+    ''' RTF as RichEdit writes it: CR LF line ends (Mono writes LF), control characters as \'hh (Mono
+    ''' writes them as they are) and characters beyond Latin-1 as \u escapes (Mono writes them as \'
+    ''' with four hex digits, which no reader takes).
+    ''' </summary>
+    Private Shared Function Windowslines(ByVal rtf As String) As String
+        rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "\\'([0-9A-F]{4})", Function(m) "\u" & CShort(Convert.ToInt32(m.Groups(1).Value, 16) - If(Convert.ToInt32(m.Groups(1).Value, 16) > 32767, 65536, 0)) & "?")
+        rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "[\x00-\x08\x0B\x0C\x0E-\x1F]", Function(m) "\'" & Hex(AscW(m.Value)).ToLower().PadLeft(2, "0"c))
+        Return rtf.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
+    End Function
+
+    Private Shared Function Lines(ByVal text As String) As Integer
+        Return text.Length - text.Replace(vbLf, "").Length
+    End Function
+
+    ''' <summary>
+    ''' RTF with its characters beyond ASCII written as \u escapes: RichEdit reads them in the
+    ''' system code page, Mono's reader makes "?" of them.
+    ''' </summary>
+    Private Shared Function Escaped(ByVal rtf As String) As String
+        Dim sb As New System.Text.StringBuilder()
+        For Each c As Char In rtf
+            If AscW(c) > 127 Then
+                sb.Append("\u" & CShort(AscW(c) - If(AscW(c) > 32767, 65536, 0)) & "?")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString()
     End Function
 End Class
