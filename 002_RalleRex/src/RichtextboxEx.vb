@@ -11,6 +11,9 @@
 Public Class RichtextboxEx
     Inherits RichTextBox
 
+    Private Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private _contentheight As Integer = -1
+
     ''' <summary>
     ''' Puts rtf in at the 0-based character position; the caret ends after it. text is the plain
     ''' form of the same content: what the RTF holds beyond it is left out (the closing paragraph
@@ -155,7 +158,6 @@ Public Class RichtextboxEx
     ' takes two positions, so Text shows a hidden run of n characters as n zero-width spaces and
     ' then the n characters.
 
-    Private Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
     Private _hiddenend As Boolean
 
     Public Overrides Property Text() As String
@@ -234,19 +236,6 @@ Public Class RichtextboxEx
             End Function)
     End Function
 
-    ''' <summary>
-    ''' RichEdit reports the size of its content after each change (ContentsResized), by which the
-    ''' terminal sizes this box; Mono does not.
-    ''' </summary>
-    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
-        MyBase.OnTextChanged(e)
-        Dim height As Integer = Me.GetPositionFromCharIndex(Me.TextLength).Y + Me.Font.Height
-        If height <> _contentheight Then
-            _contentheight = height
-            OnContentsResized(New ContentsResizedEventArgs(New Rectangle(0, 0, Me.Width, height)))
-        End If
-    End Sub
-    Private _contentheight As Integer
 
     ''' <summary>
     ''' RTF as RichEdit writes it: CR LF line ends (Mono writes LF), control characters as \'hh (Mono
@@ -278,4 +267,32 @@ Public Class RichtextboxEx
         Next
         Return sb.ToString()
     End Function
+    ''' <summary>
+    ''' Windows' rich edit control reports the size of its content (EN_REQUESTRESIZE) when the box
+    ''' is made and whenever that size changes, and MainWin sizes the box from ContentsResized;
+    ''' Mono's RichTextBox never raises it, so here it is raised from the same events: the height
+    ''' runs from the top of the first line to the bottom of the last, however the box is scrolled.
+    ''' </summary>
+    Private Sub ReportContents()
+        If Not OnMono OrElse Not IsHandleCreated Then Return
+        Dim height As Integer = GetPositionFromCharIndex(TextLength).Y - GetPositionFromCharIndex(0).Y + Font.Height
+        If height = _contentheight Then Return
+        _contentheight = height
+        OnContentsResized(New ContentsResizedEventArgs(New Rectangle(0, 0, Width, height)))
+    End Sub
+
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        ReportContents()
+    End Sub
+
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        ReportContents()
+    End Sub
+
+    Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
+        MyBase.OnFontChanged(e)
+        ReportContents()
+    End Sub
 End Class

@@ -19,7 +19,7 @@ Public Class SoapServices
         File.WriteAllLines(Path.Combine(Data, "fares.txt"), {"CA1501,1240,PEK,SHA,Y,08:00", "CA1501,680,PEK,SHA,L,08:00", "CA1519,740,PEK,SHA,K,10:30", "MU5102,590,PEK,SHA,V,09:00"})
         File.WriteAllLines(Path.Combine(Data, "policy.txt"), {"CA,*,3.00,1.50,0"})
         Dim port As Integer = FreePort()
-        _host = Start("SoapHost", port & " """ & Data & """", port)
+        _host = Stubs.Start("SoapHost", port & " """ & Data & """", port)
         Dim configfile As String = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
         Dim config As XDocument = XDocument.Load(configfile)
         config.Root.Elements("system.serviceModel").Remove()
@@ -99,7 +99,7 @@ Public Class QuickBookTests
     Implements IDisposable
 
     Private ReadOnly _port As Integer = FreePort()
-    Private ReadOnly _host As Process = Start("EtermHost", _port & " " & FreePort(), _port)
+    Private ReadOnly _host As Process = Stubs.Start("EtermHost", _port & " " & FreePort(), _port)
     Private ReadOnly _mw As New MainWin
 
     Public Sub Dispose() Implements IDisposable.Dispose
