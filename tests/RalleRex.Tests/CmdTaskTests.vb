@@ -32,7 +32,7 @@ Public Class CmdTaskTests
     <Fact>
     Public Sub ATasksResultsReachTheGrid()
         Dim port As Integer = FreePort()
-        Dim host As Diagnostics.Process = Start("EtermHost", port & " " & FreePort(), port)
+        Dim host As Diagnostics.Process = Stubs.Start("EtermHost", port & " " & FreePort(), port)
         Try
             Dim h As IntPtr = win.Handle
             win.startsocket = New Socket("P1", "127.0.0.1", CStr(port), "1", "agent01", "PASS01", "", "", "0", win, 0)
