@@ -2,15 +2,16 @@ Imports System.Reflection
 Imports RalleRex
 
 ''' <summary>系统>设置 (SystemSetup): connection profiles in config.ini, print and receipt settings in 3in1.ini.</summary>
+<Collection("App folder")>
 Public Class SetupTests
     Implements IDisposable
 
+    Private ReadOnly dir As String = AppFolder.Make()
     Private ReadOnly configini As String = Application.StartupPath & "\config.ini"
     Private ReadOnly boxes As New MsgBoxAnswers
     Private ReadOnly form As New SystemSetup
 
     Public Sub New()
-        File.Delete(configini)
         _etermconfig = New String(999, 13) {}
         form.Show()
     End Sub
@@ -18,7 +19,7 @@ Public Class SetupTests
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Close()
         boxes.Dispose()
-        File.Delete(configini)
+        Directory.Delete(dir, True)
     End Sub
 
     ''' <summary>config.ini as ND.DES decrypts it.</summary>
@@ -65,8 +66,6 @@ Public Class SetupTests
 
     <Fact>
     Public Sub PrintAndReceiptSettingsAreSavedAndReadBackByGet3in1info()
-        Dim ini As String = Application.StartupPath & "\3in1.ini"
-        File.Delete(ini)
         NowMainWin = New MainWin
         form.TabControl1.SelectedIndex = 2
         form.lptprint.Checked = True
@@ -85,7 +84,6 @@ Public Class SetupTests
         cpnr = False
         showprice = False
         get3in1info()
-        File.Delete(ini)
         Assert.True(islpt And cpnr And showprice)
         Assert.Equal({"LPT2:", "100", "150", "120", "英文"}, {lptno, beginno, endno, nowno, invoicelang})
     End Sub
