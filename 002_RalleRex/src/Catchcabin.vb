@@ -293,18 +293,20 @@ Public Class Catchcabin
             submitstr = fdcmd + os + ct + tls + sscmd + rf
             ccresult = ""
             ' When a record already exists, it is retrieved first. Only the optional _xecmd and
-            ' the sd line are sent to it, without names, contacts or time limit.
+            ' the sd line are sent to it, without names, contacts or time limit. Both replies come
+            ' back here, the record's display cleared before the sd reply is awaited.
             If Not _prePnrno = "" Then
-                _bindconfig.sendcmd("rt" + _prePnrno, 0)
+                _bindconfig.sendcmd("rt" + _prePnrno, Me)
                 While ccresult = "" And timesum <= 10
                     Thread.Sleep(50)
                 End While
+                ccresult = ""
                 If Not _xecmd = "" Then
                     fdcmd = _xecmd + vbCr + fdcmd + "@i"
                 Else
                     fdcmd += "@i"
                 End If
-                _bindconfig.sendcmd(fdcmd, 0)
+                _bindconfig.sendcmd(fdcmd, Me)
             Else
                 _bindconfig.sendcmd(submitstr, Me)
             End If
@@ -356,7 +358,10 @@ Public Class Catchcabin
         Dim userid As String = "YOUR_SMS_USERID"
         pwd = "YOUR_SMS_PASSWORD"
         mobiles = tel
-        response = Me.doGetRequest("http://203.0.113.10:5169/HttpPostSendSms1.aspx?userid=" + userid + "&pwd=" + pwd + "&mobiles=" + mobiles + "&msgcontent=" + msgcontent)
+        ' The gateway's address is the setting 3in1.ini [SMSGATEWAY] URL, else the built-in one.
+        Dim gateway As String = New Cini(Application.StartupPath & "\3in1.ini").ReadValue("SMSGATEWAY", "URL")
+        If gateway = "" Then gateway = "203.0.113.10:5169"
+        response = Me.doGetRequest("http://" + gateway + "/HttpPostSendSms1.aspx?userid=" + userid + "&pwd=" + pwd + "&mobiles=" + mobiles + "&msgcontent=" + msgcontent)
         Debug.WriteLine("Get response is: " + response)
         ' Only ErrorNumber 100 counts as sent. Any request failure gives an empty response and
         ' therefore False.

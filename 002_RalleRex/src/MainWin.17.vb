@@ -55,6 +55,46 @@ Partial Public Class MainWin
         TabControl1.SelectedTab = TabPage2
     End Sub
 
+    Private Sub ccToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ccToolStripMenuItem.Click
+        Cctool.Show()
+        Cctool.Focus()
+    End Sub
+
+    Private catchstarting As Boolean
+
+    ''' <summary>
+    ''' Starts the cabin-catching tasks of _eterm_catchcabin (added in Cctool or loaded by GetTaskInfo):
+    ''' a waiting task (state 0) whose start time has come runs as a Catchcabin on its profile's
+    ''' connection once that is signed in. One start at a time, on a pool thread, as the task's first
+    ''' query waits for its reply.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
+        If catchstarting Then Exit Sub
+        Try
+            For i As Integer = 0 To UBound(_eterm_catchcabin)
+                If _eterm_catchcabin(i, 0) = "" Then Exit For
+                Dim conn As Socket = Socket.allsocket(_eterm_catchcabin(i, 16))
+                If _eterm_catchcabin(i, 12) = "0" AndAlso conn IsNot Nothing AndAlso conn._etermconn AndAlso Not Catchcabin.alltask.ContainsKey(_eterm_catchcabin(i, 0)) AndAlso Now >= CDate(_eterm_catchcabin(i, 1)) Then
+                    catchstarting = True
+                    Threading.ThreadPool.QueueUserWorkItem(AddressOf startcatch, New Object() {conn, i})
+                    Exit For
+                End If
+            Next
+        Catch ex As Exception
+            Debug.WriteLine(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub startcatch(ByVal state As Object)
+        Dim i As Integer = state(1)
+        Try
+            Dim task As New Catchcabin(state(0), _eterm_catchcabin(i, 0), _eterm_catchcabin(i, 1), _eterm_catchcabin(i, 2), _eterm_catchcabin(i, 3), _eterm_catchcabin(i, 4), _eterm_catchcabin(i, 5), _eterm_catchcabin(i, 6), _eterm_catchcabin(i, 7), _eterm_catchcabin(i, 8), _eterm_catchcabin(i, 9), _eterm_catchcabin(i, 10), _eterm_catchcabin(i, 16), _eterm_catchcabin(i, 12), _eterm_catchcabin(i, 13), _eterm_catchcabin(i, 14), _eterm_catchcabin(i, 15))
+        Catch ex As Exception
+            Debug.WriteLine(ex.Message)
+        End Try
+        catchstarting = False
+    End Sub
+
     Private Sub showtip(ByVal s As String)
     End Sub
 

@@ -1,8 +1,9 @@
 ' Stand-in for the reservation host that RalleRex's terminal connects to (a profile's SERVER_IP and
 ' PORT): signs users in, answers availability (AV), makes bookings (SS/SD, NM, CT/OSI, TK, SSR, @I),
-' shows them (RT), shows tickets (DETR), pages (PN/PB), and takes receipt statements and tunnelled web
-' requests, from the data file it reads (data.txt). Listens on 127.0.0.1 only: a plain port and a TLS
-' port (for SECURITY 1; the certificate host.pfx is made with openssl beside the exe when missing).
+' shows them (RT) and changes them (RT, then XE, SD... @I), shows tickets (DETR), pages (PN/PB), and
+' takes receipt statements and tunnelled web requests, from the data file it reads (data.txt). Listens
+' on 127.0.0.1 only: a plain port and a TLS port (for SECURITY 1; the certificate host.pfx is made with
+' openssl beside the exe when missing).
 '   EtermHost.exe <port> <TLS port> [data file]
 ' Framing: see Session.vb.
 Imports System.Diagnostics

@@ -175,7 +175,7 @@ Public Class Session
         End If
         If line = "@" Or line = "@I" Or line = "@K" Then
             If _work Is Nothing OrElse _work.Names.Count = 0 OrElse _work.Segments.Count = 0 Then ok = False : Return "INCOMPLETE PNR"
-            _work.Code = NewCode()
+            If _work.Code = "" Then _work.Code = NewCode()
             For Each s As Segment In _work.Segments
                 s.Status = "HK"
             Next
@@ -184,6 +184,22 @@ Public Class Session
             _work = Nothing
             Return code & " -EOT SUCCESSFUL"
         End If
+        m = Regex.Match(line, "^XE[\s:]*(\d+(?:[,/]\d+)*)$")
+        If m.Success Then
+            If _work Is Nothing Then ok = False : Return "NO PNR"
+            ' The items by their display numbers (names, segments, other elements), the highest first.
+            For Each n As Integer In m.Groups(1).Value.Split(","c, "/"c).Select(Function(x) CInt(x)).OrderByDescending(Function(x) x)
+                If n > _work.Names.Count + _work.Segments.Count + _work.Elements.Count Or n < 1 Then ok = False : Return "ITEM " & n & "?"
+                If n <= _work.Names.Count Then
+                    _work.Names.RemoveAt(n - 1)
+                ElseIf n <= _work.Names.Count + _work.Segments.Count Then
+                    _work.Segments.RemoveAt(n - 1 - _work.Names.Count)
+                Else
+                    _work.Elements.RemoveAt(n - 1 - _work.Names.Count - _work.Segments.Count)
+                End If
+            Next
+            Return Display(_work)
+        End If
         If line = "I" Or line = "IG" Then
             _work = Nothing
             Return "IGNORED"
@@ -191,7 +207,12 @@ Public Class Session
         m = Regex.Match(line, "^RT[\s:]*([A-Z0-9]{5,6})?$")
         If m.Success Then
             If m.Groups(1).Success Then
-                If Bookings.ContainsKey(m.Groups(1).Value) Then Return Display(Bookings(m.Groups(1).Value))
+                If Bookings.ContainsKey(m.Groups(1).Value) Then
+                    ' The booking becomes the one being entered: changes to it end with @I, under its code.
+                    Dim b As Booking = Bookings(m.Groups(1).Value)
+                    _work = New Booking With {.Code = b.Code, .Names = New List(Of String)(b.Names), .Segments = New List(Of Segment)(b.Segments), .Elements = New List(Of String)(b.Elements)}
+                    Return Display(_work)
+                End If
             ElseIf _work IsNot Nothing Then
                 Return Display(_work)
             End If

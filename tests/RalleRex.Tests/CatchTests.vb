@@ -1,0 +1,115 @@
+Imports System.Reflection
+Imports RalleRex
+
+''' <summary>Cabin catching (工具>抓位子): tasks run on a profile's connection to the stand-in host.</summary>
+Public Class CatchTests
+    Implements IDisposable
+
+    Private ReadOnly hostport As Integer = FreePort()
+    Private ReadOnly host As Process = Start("EtermHost", hostport & " " & FreePort(), hostport)
+    Private ReadOnly smsport As Integer = FreePort()
+    Private ReadOnly record As String = Path.GetTempFileName()
+    Private ReadOnly gateway As Process = Start("SmsGateway", smsport & " """ & record & """", smsport)
+    Private ReadOnly tasks As New Cini(Application.StartupPath & "\taskinfo.ini")
+    Private ReadOnly settingsfile As String = Application.StartupPath & "\3in1.ini"
+    Private ReadOnly hadsettings As Boolean = File.Exists(settingsfile)
+    Private ReadOnly settings As New Cini(settingsfile)
+    Private ReadOnly mw As New MainWin()
+    Private ReadOnly conn As RalleRex.Socket
+
+    Public Sub New()
+        settings.WriteValue("SMSGATEWAY", "URL", "127.0.0.1:" & smsport)
+        conn = New RalleRex.Socket("CATCH", "127.0.0.1", hostport, "1", "AGENT01", "PASS01", "", "", "0", mw, 0)
+        For i As Integer = 1 To 100
+            If conn._etermconn Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        conn.client_close(False)
+        mw.Dispose()
+        host.Kill()
+        gateway.Kill()
+        File.Delete(Application.StartupPath & "\taskinfo.ini")
+        If hadsettings Then settings.RemoveSection("SMSGATEWAY") Else File.Delete(settingsfile)
+    End Sub
+
+    ''' <summary>What read gives once it is neither empty nor "0", within 20 s.</summary>
+    Private Shared Function Outcome(ByVal read As Func(Of String)) As String
+        For i As Integer = 1 To 200
+            If read() <> "" And read() <> "0" Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return read()
+    End Function
+
+    ''' <summary>The task's state in taskinfo.ini once it has ended.</summary>
+    Private Function Outcome(ByVal cid As String) As String
+        Return Outcome(Function() tasks.ReadValue(cid, "STATE"))
+    End Function
+
+    <Fact>
+    Public Sub TaskOnAnExistingPnrBooksTheOpenCabinAndSendsTheNotice()
+        Using cc As New Cctool()
+            cc.Show()
+            cc.dep.Text = "PEK" : cc.des.Text = "CTU" : cc.flightno.Text = "CA4111" : cc.cabin.Text = "Y"
+            cc.flightdate.Text = "16JUN" : cc.flighttime.Text = "1900"
+            Click(cc.Button9)
+            cc.freshinterval.Text = "1"
+            cc.passenger.Text = "ZHANG/SAN,LI/SI"
+            cc.prePnrno.Text = "HX1234"
+            cc.xecmd.Text = "xe3"
+            cc.tel.Text = "13900000001"
+            cc.whichconfig.Text = "CATCH"
+            Assert.Equal("添加任务成功!", MessageOf(Sub() Click(cc.Button8)))
+            Dim cid As String = Split(CStr(cc.ListBox2.Items(cc.ListBox2.Items.Count - 1)), "-")(0)
+            ' MainWin's timer starts the waiting task; CA4111 is on the second page of the flights.
+            GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mw.Timer1, {EventArgs.Empty})
+            Assert.Equal("8", Outcome(cid))
+            Assert.Equal("HX1234", tasks.ReadValue(cid, "PREPNRNO"))
+            Assert.Contains(vbTab & "13900000001" & vbTab & "HX1234抓位成功!【民航信息】", Outcome(Function() File.ReadAllText(record)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewTaskBooksAPnr()
+        Dim task As New Catchcabin(conn, "catchtest1", "", "", "1", "PEK", "SHA", "CA1501", "16JUN", "0800", "WANG/WU", "Y", "", "0", "", "", "")
+        Assert.Equal("8", Outcome("catchtest1"))
+        Assert.Matches("^[A-Z0-9]{6}$", tasks.ReadValue("catchtest1", "PREPNRNO"))
+    End Sub
+
+    <Fact>
+    Public Sub TaskOnAFullFlightStopsAtItsEndTime()
+        Dim ends As Date = Now.AddSeconds(3)
+        Dim task As New Catchcabin(conn, "catchtest2", "", ends.ToString("yyyy-MM-dd HH:mm:ss"), "1", "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
+        Assert.Equal("", tasks.ReadValue("catchtest2", "STATE"))
+        Assert.Equal("4", Outcome("catchtest2"))
+        Assert.True(Now >= ends)
+        task.Dispose()
+    End Sub
+
+    ''' <summary>Raises a button's Click as a user's click does.</summary>
+    Private Shared Sub Click(ByVal b As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Runs action and returns the text of the message box it shows, closing it.</summary>
+    Private Shared Function MessageOf(ByVal action As Action) As String
+        Dim text As String = Nothing
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If f.GetType().Name = "MessageBoxForm" Then
+                                       text = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                                       t.Stop()
+                                       f.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        action()
+        t.Dispose()
+        Return text
+    End Function
+End Class
