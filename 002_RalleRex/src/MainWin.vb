@@ -354,8 +354,8 @@ Partial Public Class MainWin
             If startsocket IsNot Nothing Then
                 If startsocket._etermconn Then
                     ' Every task is disposed before client_close runs. The loop stops as soon as
-                    ' alltask is empty.
-                    For Each catchtask As DictionaryEntry In Catchcabin.alltask
+                    ' alltask is empty; it runs over a copy, as Dispose removes the task from alltask.
+                    For Each catchtask As DictionaryEntry In New Hashtable(Catchcabin.alltask)
                         CType(catchtask.Value, Catchcabin).Dispose()
                         If Catchcabin.alltask.Count = 0 Then
                             Exit For

@@ -89,6 +89,17 @@ Public Class CatchTests
         task.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub DisconnectEndsEveryTaskAndTheConnection()
+        mw.startsocket = conn
+        For Each cid As String In {"catchtest3", "catchtest4"}
+            Dim task As New Catchcabin(conn, cid, "", Now.AddHours(1).ToString("yyyy-MM-dd HH:mm:ss"), "60", "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
+        Next
+        mw.ToolStripButton1.PerformClick()
+        Assert.Empty(Catchcabin.alltask)
+        Assert.False(conn._etermconn)
+    End Sub
+
     ''' <summary>Raises a button's Click as a user's click does.</summary>
     Private Shared Sub Click(ByVal b As Button)
         GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
