@@ -1,0 +1,74 @@
+Imports System.Diagnostics
+Imports RalleRex
+
+''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>
+Public Class SocketTests
+    Implements IDisposable
+
+    Private ReadOnly _port As Integer = FreePort()
+    Private ReadOnly _tlsport As Integer = FreePort()
+    Private ReadOnly _host As Process = Start("EtermHost", _port & " " & _tlsport, _port)
+    Private ReadOnly _mw As New MainWin
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each s As Socket In Socket.allsocket.Values.Cast(Of Socket).ToList()
+            s.client_close(False)
+        Next
+        _host.Kill()
+        _mw.Dispose()
+    End Sub
+
+    Private Function Connect(ByVal pass As String, Optional ByVal security As String = "0") As Socket
+        ' The window's handle lets the socket's callbacks run (on Application.DoEvents). The refusal
+        ' test goes without: its message box would wait for a click.
+        If pass <> "WRONG" Then
+            Dim h As IntPtr = _mw.Handle
+        End If
+        Return New Socket("P1", "127.0.0.1", CStr(If(security = "1", _tlsport, _port)), "1", "agent01", pass, "", "", security, _mw, 0)
+    End Function
+
+    ''' <summary>Pumps the window's messages (the socket's callbacks) until done or 15 s.</summary>
+    Private Shared Function Until(ByVal done As Func(Of Boolean)) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While Not done() And sw.ElapsedMilliseconds < 15000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return done()
+    End Function
+
+    <Fact>
+    Public Sub SignsInAndShowsAReplyFormatted()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        Assert.Same(s, Socket.allsocket("P1"))
+        s.sendcmd("AV PEKSHA/16JUN", 0)
+        Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("MU5102")))
+        Assert.EndsWith(TrgCode, _mw.RichtextboxEx1.Text.TrimEnd())
+        Assert.Equal("AV PEKSHA/16JUN", Module1.nowcmd)
+    End Sub
+
+    <Fact>
+    Public Sub RefusesAWrongPassword()
+        Dim s As Socket = Connect("WRONG")
+        Assert.True(Until(Function() Not Socket.allsocket.ContainsKey("P1")))
+        Assert.False(s._etermconn)
+    End Sub
+
+    <Fact>
+    Public Sub SignsInOverTls()
+        Dim s As Socket = Connect("PASS01", "1")
+        Assert.True(Until(Function() s._etermconn))
+    End Sub
+
+    <Fact>
+    Public Sub CloseSignsOffAndTurnsTheButtonsBack()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        _mw.ToolStripButton1.Enabled = True
+        s.client_close(False)
+        Assert.False(s._etermconn)
+        Assert.False(Socket.allsocket.ContainsKey("P1"))
+        Assert.True(Until(Function() Not _mw.ToolStripButton1.Enabled))
+    End Sub
+End Class
