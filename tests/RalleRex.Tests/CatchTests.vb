@@ -53,16 +53,17 @@ Public Class CatchTests
     Public Sub TaskOnAnExistingPnrBooksTheOpenCabinAndSendsTheNotice()
         Using cc As New Cctool()
             cc.Show()
+            Assert.Equal("数据不全!", MessageOf(AddressOf cc.Button9.PerformClick))
             cc.dep.Text = "PEK" : cc.des.Text = "CTU" : cc.flightno.Text = "CA4111" : cc.cabin.Text = "Y"
             cc.flightdate.Text = "16JUN" : cc.flighttime.Text = "1900"
-            Click(cc.Button9)
+            cc.Button9.PerformClick()
             cc.freshinterval.Text = "1"
             cc.passenger.Text = "ZHANG/SAN,LI/SI"
             cc.prePnrno.Text = "HX1234"
             cc.xecmd.Text = "xe3"
             cc.tel.Text = "13900000001"
             cc.whichconfig.Text = "CATCH"
-            Assert.Equal("添加任务成功!", MessageOf(Sub() Click(cc.Button8)))
+            Assert.Equal("添加任务成功!", MessageOf(AddressOf cc.Button8.PerformClick))
             Dim cid As String = Split(CStr(cc.ListBox2.Items(cc.ListBox2.Items.Count - 1)), "-")(0)
             ' MainWin's timer starts the waiting task; CA4111 is on the second page of the flights.
             GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mw.Timer1, {EventArgs.Empty})
@@ -98,11 +99,6 @@ Public Class CatchTests
         mw.ToolStripButton1.PerformClick()
         Assert.Empty(Catchcabin.alltask)
         Assert.False(conn._etermconn)
-    End Sub
-
-    ''' <summary>Raises a button's Click as a user's click does.</summary>
-    Private Shared Sub Click(ByVal b As Button)
-        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
     End Sub
 
     ''' <summary>Runs action and returns the text of the message box it shows, closing it.</summary>
