@@ -1,4 +1,5 @@
 Imports System.Diagnostics
+Imports System.Drawing
 Imports RalleRex
 
 ''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>
@@ -11,12 +12,12 @@ Public Class SocketTests
     Private ReadOnly _mw As New MainWin
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each s As Socket In Socket.allsocket.Values.Cast(Of Socket).ToList()
-            s.client_close(False)
-        Next
+        If _socket IsNot Nothing Then _socket.client_close(False)
         _host.Kill()
         _mw.Dispose()
     End Sub
+
+    Private _socket As Socket
 
     Private Function Connect(ByVal pass As String, Optional ByVal security As String = "0") As Socket
         ' The window's handle lets the socket's callbacks run (on Application.DoEvents). The refusal
@@ -24,7 +25,8 @@ Public Class SocketTests
         If pass <> "WRONG" Then
             Dim h As IntPtr = _mw.Handle
         End If
-        Return New Socket("P1", "127.0.0.1", CStr(If(security = "1", _tlsport, _port)), "1", "agent01", pass, "", "", security, _mw, 0)
+        _socket = New Socket("P1", "127.0.0.1", CStr(If(security = "1", _tlsport, _port)), "1", "agent01", pass, "", "", security, _mw, 0)
+        Return _socket
     End Function
 
     ''' <summary>Pumps the window's messages (the socket's callbacks) until done or 15 s.</summary>
@@ -45,6 +47,9 @@ Public Class SocketTests
         s.sendcmd("AV PEKSHA/16JUN", 0)
         Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("MU5102")))
         Assert.EndsWith(TrgCode, _mw.RichtextboxEx1.Text.TrimEnd())
+        ' update_av_info colours the open classes: MU5102's "YA" cell.
+        _mw.RichtextboxEx1.Select(_mw.RichtextboxEx1.Text.IndexOf("YA", _mw.RichtextboxEx1.Text.IndexOf("MU5102")), 2)
+        Assert.Equal(Color.FromArgb(Val(_cabinAcolor)).ToArgb(), _mw.RichtextboxEx1.SelectionColor.ToArgb())
         Assert.Equal("AV PEKSHA/16JUN", Module1.nowcmd)
     End Sub
 
@@ -53,6 +58,22 @@ Public Class SocketTests
         Dim s As Socket = Connect("WRONG")
         Assert.True(Until(Function() Not Socket.allsocket.ContainsKey("P1")))
         Assert.False(s._etermconn)
+    End Sub
+
+    <Fact>
+    Public Sub SignsInByAddressFromTheBoundAddress()
+        Dim h As IntPtr = _mw.Handle
+        _socket = New Socket("P1", "127.0.0.1", CStr(_port), "0", "", "", "127.0.0.2", "", "0", _mw, 0)
+        Assert.True(Until(Function() _socket._etermconn))
+    End Sub
+
+    <Fact>
+    Public Sub RefundKeySendsItsFrameAndShowsTheForm()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        _mw.startsocket = s
+        _mw.refund("i")
+        Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("REFUND   INFORMATION   FORM")))
     End Sub
 
     <Fact>
