@@ -2,23 +2,22 @@ Imports System.Reflection
 Imports RalleRex
 
 ''' <summary>Cabin catching (工具>抓位子): tasks run on a profile's connection to the stand-in host.</summary>
+<Collection("App folder")>
 Public Class CatchTests
     Implements IDisposable
 
+    Private ReadOnly dir As String = AppFolder.Make()
     Private ReadOnly hostport As Integer = FreePort()
-    Private ReadOnly host As Process = Start("EtermHost", hostport & " " & FreePort(), hostport)
+    Private ReadOnly host As Process = Stubs.Start("EtermHost", hostport & " " & FreePort(), hostport)
     Private ReadOnly smsport As Integer = FreePort()
-    Private ReadOnly record As String = Path.GetTempFileName()
-    Private ReadOnly gateway As Process = Start("SmsGateway", smsport & " """ & record & """", smsport)
-    Private ReadOnly tasks As New Cini(Application.StartupPath & "\taskinfo.ini")
-    Private ReadOnly settingsfile As String = Application.StartupPath & "\3in1.ini"
-    Private ReadOnly hadsettings As Boolean = File.Exists(settingsfile)
-    Private ReadOnly settings As New Cini(settingsfile)
+    Private ReadOnly record As String = Path.Combine(dir, "sms.log")
+    Private ReadOnly gateway As Process = Stubs.Start("SmsGateway", smsport & " """ & record & """", smsport)
+    Private ReadOnly tasks As New Cini(Path.Combine(dir, "taskinfo.ini"))
     Private ReadOnly mw As New MainWin()
     Private ReadOnly conn As RalleRex.Socket
 
     Public Sub New()
-        settings.WriteValue("SMSGATEWAY", "URL", "127.0.0.1:" & smsport)
+        Call New Cini(Path.Combine(dir, "3in1.ini")).WriteValue("SMSGATEWAY", "URL", "127.0.0.1:" & smsport)
         conn = New RalleRex.Socket("CATCH", "127.0.0.1", hostport, "1", "AGENT01", "PASS01", "", "", "0", mw, 0)
         For i As Integer = 1 To 100
             If conn._etermconn Then Exit For
@@ -31,8 +30,7 @@ Public Class CatchTests
         mw.Dispose()
         host.Kill()
         gateway.Kill()
-        File.Delete(Application.StartupPath & "\taskinfo.ini")
-        If hadsettings Then settings.RemoveSection("SMSGATEWAY") Else File.Delete(settingsfile)
+        Directory.Delete(dir, True)
     End Sub
 
     ''' <summary>What read gives once it is neither empty nor "0", within 20 s.</summary>
@@ -69,7 +67,7 @@ Public Class CatchTests
             GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mw.Timer1, {EventArgs.Empty})
             Assert.Equal("8", Outcome(cid))
             Assert.Equal("HX1234", tasks.ReadValue(cid, "PREPNRNO"))
-            Assert.Contains(vbTab & "13900000001" & vbTab & "HX1234抓位成功!【民航信息】", Outcome(Function() File.ReadAllText(record)))
+            Assert.Contains(vbTab & "13900000001" & vbTab & "HX1234抓位成功!【民航信息】", Outcome(Function() If(File.Exists(record), File.ReadAllText(record), "")))
         End Using
     End Sub
 
