@@ -5,8 +5,8 @@
 ''' on, this box does as RichEdit does: its RTF has CR LF line ends, setting it adds no line at the
 ''' end, it reports the size of its content, ForeColor colours all its text,
 ''' RTF put in without a colour or font table takes the colour and font given to the selection, line
-''' breaks after RTF put in stay, and
-''' characters beyond ASCII in RTF reach the box.
+''' breaks after RTF put in stay, hidden text (\v ... \v0: the #ss:/#fd:/#cmd: links behind the
+''' tokens) is kept, and characters beyond ASCII in RTF reach the box.
 ''' </summary>
 Public Class RichtextboxEx
     Inherits RichTextBox
@@ -57,10 +57,10 @@ Public Class RichtextboxEx
 
     Public Shadows Property Rtf As String
         Get
-            Return Windowslines(MyBase.Rtf)
+            Return Unhide(Windowslines(MyBase.Rtf))
         End Get
         Set(ByVal value As String)
-            MyBase.Rtf = Escaped(value)
+            MyBase.Rtf = Escaped(Hide(value))
             ' RichEdit takes the last paragraph mark as the end of the text; Mono makes a line of it.
             If System.Text.RegularExpressions.Regex.IsMatch(value, "\\par\s*}\s*$") And Me.Text.EndsWith(vbLf) Then
                 Me.Select(Me.TextLength - 1, 1)
@@ -71,13 +71,13 @@ Public Class RichtextboxEx
 
     Public Shadows Property SelectedRtf As String
         Get
-            Return Windowslines(MyBase.SelectedRtf)
+            Return Unhide(Windowslines(MyBase.SelectedRtf))
         End Get
         Set(ByVal value As String)
             Dim start As Integer = Me.SelectionStart
             Dim rest As Integer = Me.TextLength - Me.SelectionLength
             Dim breaks As Integer = Lines(Me.Text) - Lines(Me.SelectedText) + System.Text.RegularExpressions.Regex.Matches(value, "\\par(?![a-z])").Count
-            MyBase.SelectedRtf = Escaped(value)
+            MyBase.SelectedRtf = Escaped(Hide(value))
             Dim after As Integer = start + Me.TextLength - rest
             If Lines(Me.Text) < breaks And after < Me.TextLength Then
                 ' Mono drops the line break that follows where paragraphs are put in.
@@ -89,6 +89,7 @@ Public Class RichtextboxEx
             If InStr(value, "\colortbl") = 0 Then MyBase.SelectionColor = _color
             If InStr(value, "\fonttbl") = 0 And _font IsNot Nothing Then MyBase.SelectionFont = _font
             Me.Select(after, 0)
+            _hiddenend = OnMono And after = Me.TextLength And Hide(value) <> value
         End Set
     End Property
 
@@ -140,6 +141,100 @@ Public Class RichtextboxEx
             MyBase.SaveFile(path, fileType)
         End If
     End Sub
+
+    Public Shadows Sub LoadFile(ByVal path As String, ByVal fileType As RichTextBoxStreamType)
+        If fileType = RichTextBoxStreamType.RichText Then
+            Me.Rtf = IO.File.ReadAllText(path)
+        Else
+            MyBase.LoadFile(path, fileType)
+        End If
+    End Sub
+
+    ' ---- Hidden text under Mono ----
+    ' RichEdit keeps hidden text in the box: not drawn, yet in Text and in the character positions,
+    ' where the click handlers find the links. Mono's RTF reader drops it. There each hidden
+    ' character is kept as a Unicode tag character (U+E0000 + the character), which Mono draws as
+    ' nothing; the RTF gives them back as \v ... \v0, and Text as the characters. A tag character
+    ' takes two positions, so Text shows a hidden run of n characters as n zero-width spaces and
+    ' then the n characters.
+
+    Private _hiddenend As Boolean
+
+    Public Overrides Property Text() As String
+        Get
+            Return Reveal(MyBase.Text)
+        End Get
+        Set(ByVal value As String)
+            MyBase.Text = value
+        End Set
+    End Property
+
+    Public Overrides Property SelectedText() As String
+        Get
+            Return Reveal(MyBase.SelectedText)
+        End Get
+        Set(ByVal value As String)
+            MyBase.SelectedText = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Mono gives appended text the colour and font set at the caret, but not right after hidden
+    ''' text: there they are given here.
+    ''' </summary>
+    Public Shadows Sub AppendText(ByVal text As String)
+        Dim start As Integer = Me.TextLength
+        Dim hidden As Boolean = _hiddenend And Me.SelectionStart = start
+        _hiddenend = False
+        MyBase.AppendText(text)
+        If hidden Then
+            Me.Select(start, Me.TextLength - start)
+            MyBase.SelectionColor = _color
+            If _font IsNot Nothing Then MyBase.SelectionFont = _font
+            Me.Select(Me.TextLength, 0)
+        End If
+    End Sub
+
+    ' "\v text\v0": the text's characters as tag characters, in \u escapes (surrogate pairs).
+    Private Shared Function Hide(ByVal rtf As String) As String
+        If Not OnMono OrElse rtf Is Nothing Then Return rtf
+        Return System.Text.RegularExpressions.Regex.Replace(rtf, "\\v(?![a-z0-9]) ?(.*?)\\v0(?![0-9]) ?",
+            Function(m)
+                Dim sb As New System.Text.StringBuilder()
+                For Each c As Char In System.Text.RegularExpressions.Regex.Replace(m.Groups(1).Value, "\\([\\{}])", "$1")
+                    If AscW(c) < 128 Then sb.Append("\u-9408?\u" & (AscW(c) - &H2400) & "?") Else sb.Append(c)
+                Next
+                Return sb.ToString()
+            End Function, System.Text.RegularExpressions.RegexOptions.Singleline)
+    End Function
+
+    ' Runs of tag characters (as Windowslines writes them) as "\v text\v0 " again.
+    Private Shared Function Unhide(ByVal rtf As String) As String
+        If Not OnMono OrElse rtf Is Nothing Then Return rtf
+        Return System.Text.RegularExpressions.Regex.Replace(rtf, "(?:\\u-9408\?\\u-(9[0-2]\d\d)\?)+",
+            Function(m)
+                Dim sb As New System.Text.StringBuilder("\v ")
+                For Each c As System.Text.RegularExpressions.Capture In m.Groups(1).Captures
+                    Dim ch As Char = ChrW(&H2400 - CInt(c.Value))
+                    If ch = "\"c Or ch = "{"c Or ch = "}"c Then sb.Append("\")
+                    sb.Append(ch)
+                Next
+                Return sb.Append("\v0 ").ToString()
+            End Function)
+    End Function
+
+    ' Each run of tag characters (two positions each) as zero-width spaces and then its characters.
+    Private Shared Function Reveal(ByVal text As String) As String
+        If text Is Nothing OrElse text.IndexOf(ChrW(&HDB40)) < 0 Then Return text
+        Return System.Text.RegularExpressions.Regex.Replace(text, "(?:\uDB40[\uDC00-\uDC7F])+",
+            Function(m)
+                Dim sb As New System.Text.StringBuilder(New String(ChrW(&H200B), m.Length \ 2))
+                For i As Integer = 1 To m.Length - 1 Step 2
+                    sb.Append(ChrW(AscW(m.Value(i)) - &HDC00))
+                Next
+                Return sb.ToString()
+            End Function)
+    End Function
 
 
     ''' <summary>

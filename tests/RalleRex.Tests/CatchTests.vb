@@ -6,7 +6,8 @@ Imports RalleRex
 Public Class CatchTests
     Implements IDisposable
 
-    Private ReadOnly dir As String = AppFolder.Make()
+    ' The program's folder for these tests; it stays, as the tests after them write there too.
+    Private Shared ReadOnly dir As String = AppFolder.Make()
     Private ReadOnly hostport As Integer = FreePort()
     Private ReadOnly host As Process = Stubs.Start("EtermHost", hostport & " " & FreePort(), hostport)
     Private ReadOnly smsport As Integer = FreePort()
@@ -30,7 +31,6 @@ Public Class CatchTests
         mw.Dispose()
         host.Kill()
         gateway.Kill()
-        Directory.Delete(dir, True)
     End Sub
 
     ''' <summary>What read gives once it is neither empty nor "0", within 20 s.</summary>
@@ -51,7 +51,7 @@ Public Class CatchTests
     Public Sub TaskOnAnExistingPnrBooksTheOpenCabinAndSendsTheNotice()
         Using cc As New Cctool()
             cc.Show()
-            Assert.Equal("数据不全!", MessageOf(AddressOf cc.Button9.PerformClick))
+            Assert.Equal("数据不全!", SmsTests.MessageOf(AddressOf cc.Button9.PerformClick))
             cc.dep.Text = "PEK" : cc.des.Text = "CTU" : cc.flightno.Text = "CA4111" : cc.cabin.Text = "Y"
             cc.flightdate.Text = "16JUN" : cc.flighttime.Text = "1900"
             cc.Button9.PerformClick()
@@ -61,7 +61,7 @@ Public Class CatchTests
             cc.xecmd.Text = "xe3"
             cc.tel.Text = "13900000001"
             cc.whichconfig.Text = "CATCH"
-            Assert.Equal("添加任务成功!", MessageOf(AddressOf cc.Button8.PerformClick))
+            Assert.Equal("添加任务成功!", SmsTests.MessageOf(AddressOf cc.Button8.PerformClick))
             Dim cid As String = Split(CStr(cc.ListBox2.Items(cc.ListBox2.Items.Count - 1)), "-")(0)
             ' MainWin's timer starts the waiting task; CA4111 is on the second page of the flights.
             GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mw.Timer1, {EventArgs.Empty})
@@ -80,11 +80,11 @@ Public Class CatchTests
 
     <Fact>
     Public Sub TaskOnAFullFlightStopsAtItsEndTime()
-        Dim ends As Date = Now.AddSeconds(3)
-        Dim task As New Catchcabin(conn, "catchtest2", "", ends.ToString("yyyy-MM-dd HH:mm:ss"), "1", "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
+        Dim ends As String = Now.AddSeconds(3).ToString("yyyy-MM-dd HH:mm:ss")
+        Dim task As New Catchcabin(conn, "catchtest2", "", ends, "1", "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
         Assert.Equal("", tasks.ReadValue("catchtest2", "STATE"))
         Assert.Equal("4", Outcome("catchtest2"))
-        Assert.True(Now >= ends)
+        Assert.True(Now >= CDate(ends))
         task.Dispose()
     End Sub
 
@@ -98,23 +98,4 @@ Public Class CatchTests
         Assert.Empty(Catchcabin.alltask)
         Assert.False(conn._etermconn)
     End Sub
-
-    ''' <summary>Runs action and returns the text of the message box it shows, closing it.</summary>
-    Private Shared Function MessageOf(ByVal action As Action) As String
-        Dim text As String = Nothing
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If f.GetType().Name = "MessageBoxForm" Then
-                                       text = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
-                                       t.Stop()
-                                       f.Close()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        action()
-        t.Dispose()
-        Return text
-    End Function
 End Class
