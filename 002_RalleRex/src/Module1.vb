@@ -16,7 +16,7 @@ Module Module1
     Public Const OPEN_EXISTING As Int32 = 3
     Public Const MB_USEGLYPHCHARS As Integer = 4
 
-    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As Object) As Integer
+    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As IntPtr
 
     <DllImport("user32.dll", EntryPoint:="CreateCaret", CharSet:=CharSet.Auto, SetLastError:=True)>
@@ -1543,6 +1543,9 @@ Module Module1
                 newRTEb.LanguageOption = RichTextBoxLanguageOptions.UIFonts
                 newRTEb.AppendText(txt)
                 newRTEb.ForeColor = Color.FromArgb(Val(_fontcolor))
+                ' Mono's ForeColor leaves the text in the box as it was; the text itself is coloured too.
+                newRTEb.SelectAll()
+                newRTEb.SelectionColor = newRTEb.ForeColor
 
                 If InStr(newRTEb.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(newRTEb.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
                     Dim newRTEtmpstr As String
@@ -1622,6 +1625,9 @@ Module Module1
                 rtbstr.LanguageOption = RichTextBoxLanguageOptions.UIFonts
                 rtbstr.AppendText(txt)
                 rtbstr.ForeColor = Color.FromArgb(Val(_fontcolor))
+                ' Mono's ForeColor leaves the text in the box as it was; the text itself is coloured too.
+                rtbstr.SelectAll()
+                rtbstr.SelectionColor = rtbstr.ForeColor
 
 
                 If InStr(rtbstr.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbstr.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then

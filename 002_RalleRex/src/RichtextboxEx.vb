@@ -26,6 +26,23 @@ Public Class RichtextboxEx
     ''' <summary>
     ''' A block caret, as wide as one character of the box's font and as high as a line.
     ''' </summary>
+    ''' <summary>
+    ''' Windows raises ContentsResized whenever the content's height changes, and MainWin sizes the
+    ''' box inside its scrolling panel from it; Mono's RichTextBox never raises it, so there the box
+    ''' raises it itself after each change of text. The height is measured from the first
+    ''' character, as the box may be scrolled.
+    ''' </summary>
+    Private _contentheight As Integer = -1
+
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return
+        Dim height As Integer = GetPositionFromCharIndex(TextLength).Y - GetPositionFromCharIndex(0).Y + Font.Height
+        If height = _contentheight Then Return
+        _contentheight = height
+        OnContentsResized(New ContentsResizedEventArgs(New Rectangle(Left, Top, Width, height)))
+    End Sub
+
     Public Sub DrawCaret()
         Dim width As Integer = TextRenderer.MeasureText("W", Me.Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPadding).Width
         CreateCaret(Me.Handle, IntPtr.Zero, width, Me.Font.Height)
