@@ -43,6 +43,24 @@ Public Class RichtextboxEx
         OnContentsResized(New ContentsResizedEventArgs(New Rectangle(Left, Top, Width, height)))
     End Sub
 
+    ''' <summary>
+    ''' The font of the selection; Nothing when it has none, as Windows answers for mixed fonts.
+    ''' Mono's getter throws where its caret sits on a line it split without a format of its own
+    ''' (after a new line typed at the end), and the key handlers read it on every key.
+    ''' </summary>
+    Public Shadows Property SelectionFont As Font
+        Get
+            Try
+                Return MyBase.SelectionFont
+            Catch ex As NullReferenceException
+                Return Nothing
+            End Try
+        End Get
+        Set(ByVal value As Font)
+            MyBase.SelectionFont = value
+        End Set
+    End Property
+
     Public Sub DrawCaret()
         Dim width As Integer = TextRenderer.MeasureText("W", Me.Font, New Size(Integer.MaxValue, Integer.MaxValue), TextFormatFlags.NoPadding).Width
         CreateCaret(Me.Handle, IntPtr.Zero, width, Me.Font.Height)

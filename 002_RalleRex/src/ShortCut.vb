@@ -198,8 +198,8 @@ Public Class ShortCut
                 End If
             Next
             ' The new section number is one more than the number in the last listed row's section
-            ' name, for example "SHORTCUT7" gives 8.
-            opk = CInt(Val(Replace(_shortcutkey(i - 1, 5), "SHORTCUT", "")) + 1)
+            ' name, for example "SHORTCUT7" gives 8; with no rows yet it is 1.
+            If i > 0 Then opk = CInt(Val(Replace(_shortcutkey(i - 1, 5), "SHORTCUT", "")) + 1) Else opk = 1
             ' Unchecked boxes are not written, so the row keeps whatever these two cells already
             ' hold.
             If CheckBox1.Checked = True Then _shortcutkey(i, 0) = "CTRL"

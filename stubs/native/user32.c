@@ -3,7 +3,8 @@
  * GetCaretPos. Mono has no user32; this library hands the calls to Mono's own window layer
  * (System.Windows.Forms.XplatUI and Control) through Mono's exported embedding API, so a message
  * sent to a control is handled by it as on Windows: WM_CHAR types a character, WM_KEYDOWN raises
- * KeyDown and does the key's work, WM_CLEAR deletes the selection. Built by RalleRex.vbproj into
+ * KeyDown and does the key's work (Enter left unhandled starts a new line in a text box, as the
+ * rich edit control does on the key itself), WM_CLEAR deletes the selection. Built by RalleRex.vbproj into
  * libuser32.so beside the exe; App.config maps the DLL name to it. */
 #include <stdint.h>
 
@@ -24,7 +25,10 @@ extern Mono *mono_object_isinst(Mono *obj, Mono *klass);
 extern void *mono_object_unbox(Mono *obj);
 extern Mono *mono_string_new(Mono *domain, const char *text);
 
+#define WM_KEYDOWN 0x0100
+#define WM_CHAR 0x0102
 #define WM_CLEAR 0x0303
+#define VK_RETURN 0x0D
 #define EM_GETFIRSTVISIBLELINE 0x00CE
 #define GWL_STYLE (-16)
 #define WS_CHILD 0x40000000
@@ -95,6 +99,23 @@ static intptr_t send(intptr_t hwnd, uint32_t msg, intptr_t wparam, intptr_t lpar
             call(swf("TextBoxBase"), "set_SelectedText", 1, tb, args);
         }
         return 0;
+    case WM_KEYDOWN:
+        /* Windows' rich edit control starts a new line on the Enter key itself when KeyDown leaves
+         * it; Mono's text boxes do that on the character (WM_CHAR 13) only. */
+        if (w == VK_RETURN && (tb = control(hwnd, "TextBoxBase")) != 0) {
+            args[0] = &h;
+            args[1] = &msg32;
+            args[2] = &w;
+            args[3] = &l;
+            if (!(box = call(swf("Message"), "Create", 4, 0, args)))
+                return 0;
+            args[0] = mono_object_unbox(box);
+            box2 = call(swf("Control"), "ProcessKeyMessage", 1, tb, args);
+            if (box2 && !*(uint8_t *)mono_object_unbox(box2))
+                send(hwnd, WM_CHAR, VK_RETURN, lparam);
+            return 0;
+        }
+        break;
     case EM_GETFIRSTVISIBLELINE:
         /* The line at the top left corner of the box. */
         if ((tb = control(hwnd, "TextBoxBase")) != 0) {
