@@ -11,7 +11,37 @@ Public Class RichtextboxEx
     ''' </summary>
     Public Sub InsertRtf(ByVal text As String, ByVal rtf As String, ByVal position As Integer)
         Me.Select(position, 0)
-        Me.SelectedRtf = rtf
+        If documentfield Is Nothing Then
+            Me.SelectedRtf = rtf
+            Return
+        End If
+        ' Mono's SelectedRtf keeps a closing line end inside the last line without starting the
+        ' next one, so text typed after it is laid out a line too low once that line is edited.
+        ' There the content goes in as text, a run of one font and colour at a time.
+        Using source As New RichTextBox
+            ' Where the RTF names no colour or font, the box's own hold, as when it goes in directly.
+            source.ForeColor = ForeColor
+            source.Font = Font
+            ' Mono writes RTF lines with LF where Windows writes CR LF, so the closing paragraph
+            ' mark that the callers take off in the Windows form ("\par" CR LF "}") goes here.
+            source.Rtf = rtf.Replace("\par" & vbLf & "}", "}")
+            Dim start As Integer = 0
+            While start < source.TextLength
+                source.Select(start, 1)
+                Dim runfont As Font = source.SelectionFont
+                Dim runcolor As Color = source.SelectionColor
+                Dim finish As Integer = start + 1
+                While finish < source.TextLength
+                    source.Select(finish, 1)
+                    If Not source.SelectionColor.Equals(runcolor) OrElse Not Object.Equals(source.SelectionFont, runfont) Then Exit While
+                    finish += 1
+                End While
+                If runfont IsNot Nothing Then Me.SelectionFont = runfont
+                Me.SelectionColor = runcolor
+                Me.SelectedText = source.Text.Substring(start, finish - start)
+                start = finish
+            End While
+        End Using
     End Sub
 
     ''' <summary>
@@ -29,15 +59,18 @@ Public Class RichtextboxEx
     ''' <summary>
     ''' Windows raises ContentsResized whenever the content's height changes, and MainWin sizes the
     ''' box inside its scrolling panel from it; Mono's RichTextBox never raises it, so there the box
-    ''' raises it itself after each change of text. The height is measured from the first
-    ''' character, as the box may be scrolled.
+    ''' raises it itself after each change of text, with the height of Mono's laid-out text (its
+    ''' internal document, which only Mono's text boxes have) and margins.
     ''' </summary>
+    Private Shared ReadOnly documentfield As Reflection.FieldInfo = GetType(TextBoxBase).GetField("document", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
     Private _contentheight As Integer = -1
 
     Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
         MyBase.OnTextChanged(e)
-        If Type.GetType("Mono.Runtime") Is Nothing Then Return
-        Dim height As Integer = GetPositionFromCharIndex(TextLength).Y - GetPositionFromCharIndex(0).Y + Font.Height
+        If documentfield Is Nothing Then Return
+        Dim document As Object = documentfield.GetValue(Me)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim height As Integer = CInt(document.GetType().GetProperty("Height", flags).GetValue(document, Nothing)) + 2 * CInt(document.GetType().GetField("top_margin", flags).GetValue(document)) + Me.Height - ClientRectangle.Height + 2
         If height = _contentheight Then Return
         _contentheight = height
         OnContentsResized(New ContentsResizedEventArgs(New Rectangle(Left, Top, Width, height)))
