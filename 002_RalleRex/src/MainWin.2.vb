@@ -78,7 +78,8 @@ Partial Public Class MainWin
         End If
         colOffset = RichtextboxEx1.SelectionStart - lineStart
         lineEnd = InStr(selStart + 1, RichtextboxEx1.Text, vbLf)
-        If lineEnd = 0 Then lineEnd = RichtextboxEx1.TextLength - 1
+        ' The last line has no line feed of its own and is removed through the end of the text.
+        If lineEnd = 0 Then lineEnd = RichtextboxEx1.TextLength
         RichtextboxEx1.SelectionStart = lineStart
         If lineEnd >= lineStart Then
             ' The selection reaches through the line's own line feed, so the whole line, including
