@@ -239,6 +239,9 @@ Partial Class MainWin
         SyncLock TabControl1
             ' Tabs 0 to 2 are fixed. Only tabs opened later can be closed.
             If tc > 2 Then
+                ' The terminal's tab, where the focus goes next, is selected first: Mono cannot
+                ' remove the selected tab (it looks the page up again while moving the focus).
+                TabControl1.SelectedIndex = 0
                 TabControl1.TabPages.RemoveAt(tc)
                 RichtextboxEx1.Focus()
             Else

@@ -384,7 +384,8 @@ Partial Public Class MainWin
                     Debug.WriteLine(tmpctrl1.GetType().Name)
                     Dim bu1 As WebBrowser = CType(tmpctrl1, WebBrowser)
                     bu1.Focus()
-                    bu1.Document.Focus()
+                    ' Mono's browser has no engine, so there is no Document to focus.
+                    If bu1.Document IsNot Nothing Then bu1.Document.Focus()
                 End If
             Next
         End If
