@@ -55,7 +55,30 @@ Partial Public Class MainWin
         TabControl1.SelectedTab = TabPage2
     End Sub
 
+    ''' <summary>
+    ''' Shows the hint list under the caret with the examples for the command just typed. s is the
+    ''' entry of lists that TextChanged found ("AV H/", "SSR:FOID"...); GetListItem knows the
+    ''' commands without blanks, colons and slashes. The first example is selected, so that Tab
+    ''' takes it; the length is kept for TextChanged, which shows the list again once the word is
+    ''' shorter.
+    ''' </summary>
     Private Sub showtip(ByVal s As String)
+        ListBox1.Items.Clear()
+        GetListItem(Replace(Replace(Replace(s, " ", ""), ":", ""), "/", ""))
+        If ListBox1.Items.Count = 0 Then
+            ListBox1.Visible = False
+            Exit Sub
+        End If
+        nowshowlen = s.Length
+        Dim caret As Point = RichtextboxEx1.GetPositionFromCharIndex(RichtextboxEx1.SelectionStart)
+        ListBox1.Location = New Point(RichtextboxEx1.Left + caret.X, RichtextboxEx1.Top + caret.Y + RichtextboxEx1.Font.Height)
+        ListBox1.SelectedIndex = 0
+        ' A list is window-coloured on Windows; Mono's takes the black of the panel it sits in, and
+        ' DrawItem writes the examples in black.
+        ListBox1.BackColor = SystemColors.Window
+        ListBox1.Visible = True
+        ListBox1.BringToFront()
+        RichtextboxEx1.Focus()
     End Sub
 
     Public Sub showrightcol(ByVal content As String)

@@ -36,7 +36,7 @@ Partial Public Class MainWin
             ListBox1.Items.Add("例:NM:2TEST/AAA/CBBG")
         ElseIf keyword = "CCV" Then
             ListBox1.Items.Add("例:CCV:TP122000200594946/1260.00/1210/CNY")
-        ElseIf keyword = "CD:" Then
+        ElseIf keyword = "CD" Then
             ListBox1.Items.Add("例:CD:ORD")
         ElseIf keyword = "CHLD" Or keyword = "SSRCHLD" Then
             ListBox1.Items.Add("例:SSR CHLD CA HK1 01JUN03/P1")
