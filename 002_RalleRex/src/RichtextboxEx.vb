@@ -77,6 +77,26 @@ Public Class RichtextboxEx
     End Sub
 
     ''' <summary>
+    ''' Windows' ForeColor colours all the text in the box too, so the colour that the sign-in and
+    ''' 字体设置 give reaches the text on the screen; Mono's colours only text that comes later, so
+    ''' there the text is coloured as well.
+    ''' </summary>
+    Public Overrides Property ForeColor As Color
+        Get
+            Return MyBase.ForeColor
+        End Get
+        Set(ByVal value As Color)
+            MyBase.ForeColor = value
+            If documentfield Is Nothing OrElse TextLength = 0 Then Return
+            Dim start As Integer = SelectionStart
+            Dim length As Integer = SelectionLength
+            SelectAll()
+            SelectionColor = value
+            Me.Select(start, length)
+        End Set
+    End Property
+
+    ''' <summary>
     ''' The font of the selection; Nothing when it has none, as Windows answers for mixed fonts.
     ''' Mono's getter throws where its caret sits on a line it split without a format of its own
     ''' (after a new line typed at the end), and the key handlers read it on every key.
