@@ -11,6 +11,7 @@
 typedef struct _Mono Mono;
 extern Mono *mono_get_root_domain(void);
 extern Mono *mono_thread_attach(Mono *domain);
+extern Mono *mono_domain_get(void);
 extern Mono *mono_image_loaded(const char *name);
 extern Mono *mono_class_from_name(Mono *image, const char *space, const char *name);
 extern Mono *mono_class_get_method_from_name(Mono *klass, const char *name, int count);
@@ -41,10 +42,22 @@ typedef struct { int32_t x, y; } POINT;
 /* The caret position last set, for GetCaretPos when the window layer has no caret. */
 static POINT caret_pos;
 
+/* The application domain of the caller: the controls and their handles are kept per domain (a
+ * test runner keeps its tests in a domain of their own). */
+static Mono *domain(void)
+{
+    Mono *d = mono_domain_get();
+    if (!d) {
+        mono_thread_attach(mono_get_root_domain());
+        d = mono_domain_get();
+    }
+    return d;
+}
+
 static Mono *swf(const char *name)
 {
     Mono *image;
-    mono_thread_attach(mono_get_root_domain());
+    domain();
     image = mono_image_loaded("System.Windows.Forms");
     return image ? mono_class_from_name(image, "System.Windows.Forms", name) : 0;
 }
@@ -95,7 +108,7 @@ static intptr_t send(intptr_t hwnd, uint32_t msg, intptr_t wparam, intptr_t lpar
     case WM_CLEAR:
         /* Deletes the selection of an edit box. */
         if ((tb = control(hwnd, "TextBoxBase")) != 0) {
-            args[0] = mono_string_new(mono_get_root_domain(), "");
+            args[0] = mono_string_new(domain(), "");
             call(swf("TextBoxBase"), "set_SelectedText", 1, tb, args);
         }
         return 0;
@@ -205,7 +218,7 @@ static Mono *x11caret(Mono **klass)
     *klass = swf("CaretStruct");
     if (!x11 || !*klass || !(field = mono_class_get_field_from_name(x11, "Caret")))
         return 0;
-    return mono_field_get_value_object(mono_get_root_domain(), field, 0);
+    return mono_field_get_value_object(domain(), field, 0);
 }
 
 int32_t SetCaretPos(int32_t x, int32_t y)
