@@ -3,15 +3,14 @@
  * GetCaretPos. Mono has no user32; this library hands the calls to Mono's own window layer
  * (System.Windows.Forms.XplatUI and Control) through Mono's exported embedding API, so a message
  * sent to a control is handled by it as on Windows: WM_CHAR types a character, WM_KEYDOWN raises
- * KeyDown and does the key's work (Enter left unhandled starts a new line in a text box, as the
- * rich edit control does on the key itself), WM_CLEAR deletes the selection. Built by RalleRex.vbproj into
+ * KeyDown and does the key's work, WM_CLEAR deletes the selection. Built by RalleRex.vbproj into
  * libuser32.so beside the exe; App.config maps the DLL name to it. */
 #include <stdint.h>
 
 typedef struct _Mono Mono;
 extern Mono *mono_get_root_domain(void);
-extern Mono *mono_thread_attach(Mono *domain);
 extern Mono *mono_domain_get(void);
+extern Mono *mono_thread_attach(Mono *domain);
 extern Mono *mono_image_loaded(const char *name);
 extern Mono *mono_class_from_name(Mono *image, const char *space, const char *name);
 extern Mono *mono_class_get_method_from_name(Mono *klass, const char *name, int count);
@@ -28,8 +27,8 @@ extern Mono *mono_string_new(Mono *domain, const char *text);
 
 #define WM_KEYDOWN 0x0100
 #define WM_CHAR 0x0102
-#define WM_CLEAR 0x0303
 #define VK_RETURN 0x0D
+#define WM_CLEAR 0x0303
 #define EM_GETFIRSTVISIBLELINE 0x00CE
 #define GWL_STYLE (-16)
 #define WS_CHILD 0x40000000
@@ -42,16 +41,12 @@ typedef struct { int32_t x, y; } POINT;
 /* The caret position last set, for GetCaretPos when the window layer has no caret. */
 static POINT caret_pos;
 
-/* The application domain of the caller: the controls and their handles are kept per domain (a
- * test runner keeps its tests in a domain of their own). */
+/* The calling thread's domain: the calls come from managed code, whose objects live there. */
 static Mono *domain(void)
 {
-    Mono *d = mono_domain_get();
-    if (!d) {
+    if (!mono_domain_get())
         mono_thread_attach(mono_get_root_domain());
-        d = mono_domain_get();
-    }
-    return d;
+    return mono_domain_get();
 }
 
 static Mono *swf(const char *name)
@@ -112,23 +107,6 @@ static intptr_t send(intptr_t hwnd, uint32_t msg, intptr_t wparam, intptr_t lpar
             call(swf("TextBoxBase"), "set_SelectedText", 1, tb, args);
         }
         return 0;
-    case WM_KEYDOWN:
-        /* Windows' rich edit control starts a new line on the Enter key itself when KeyDown leaves
-         * it; Mono's text boxes do that on the character (WM_CHAR 13) only. */
-        if (w == VK_RETURN && (tb = control(hwnd, "TextBoxBase")) != 0) {
-            args[0] = &h;
-            args[1] = &msg32;
-            args[2] = &w;
-            args[3] = &l;
-            if (!(box = call(swf("Message"), "Create", 4, 0, args)))
-                return 0;
-            args[0] = mono_object_unbox(box);
-            box2 = call(swf("Control"), "ProcessKeyMessage", 1, tb, args);
-            if (box2 && !*(uint8_t *)mono_object_unbox(box2))
-                send(hwnd, WM_CHAR, VK_RETURN, lparam);
-            return 0;
-        }
-        break;
     case EM_GETFIRSTVISIBLELINE:
         /* The line at the top left corner of the box. */
         if ((tb = control(hwnd, "TextBoxBase")) != 0) {
@@ -151,6 +129,12 @@ static intptr_t send(intptr_t hwnd, uint32_t msg, intptr_t wparam, intptr_t lpar
     args[2] = &w;
     args[3] = &l;
     box = call(swf("XplatUI"), "SendMessage", 4, 0, args);
+    if (msg == WM_KEYDOWN && w == VK_RETURN) {
+        /* Enter, as typing it does: the key, then the line break that it types (the rich edit
+         * control breaks the line on the key itself). */
+        msg32 = WM_CHAR;
+        call(swf("XplatUI"), "SendMessage", 4, 0, args);
+    }
     return box ? *(intptr_t *)mono_object_unbox(box) : 0;
 }
 
