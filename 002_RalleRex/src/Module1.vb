@@ -1562,9 +1562,6 @@ Module Module1
                 newRTEb.LanguageOption = RichTextBoxLanguageOptions.UIFonts
                 newRTEb.AppendText(txt)
                 newRTEb.ForeColor = Color.FromArgb(Val(_fontcolor))
-                ' Mono's ForeColor leaves the text in the box as it was; the text itself is coloured too.
-                newRTEb.SelectAll()
-                newRTEb.SelectionColor = newRTEb.ForeColor
 
                 If InStr(newRTEb.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(newRTEb.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
                     Dim newRTEtmpstr As String
@@ -1644,9 +1641,6 @@ Module Module1
                 rtbstr.LanguageOption = RichTextBoxLanguageOptions.UIFonts
                 rtbstr.AppendText(txt)
                 rtbstr.ForeColor = Color.FromArgb(Val(_fontcolor))
-                ' Mono's ForeColor leaves the text in the box as it was; the text itself is coloured too.
-                rtbstr.SelectAll()
-                rtbstr.SelectionColor = rtbstr.ForeColor
 
 
                 If InStr(rtbstr.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbstr.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then

@@ -178,9 +178,15 @@ Public Class RichtextboxEx
         End Set
     End Property
 
+    ''' <summary>
+    ''' The selection as RichEdit gives it, hidden characters included; without the zero-width spaces
+    ''' that keep Text's positions, which a copy would carry along to the clipboard.
+    ''' </summary>
     Public Overrides Property SelectedText() As String
         Get
-            Return Reveal(MyBase.SelectedText)
+            Dim hidden As String = MyBase.SelectedText
+            If hidden Is Nothing OrElse hidden.IndexOf(ChrW(&HDB40)) < 0 Then Return hidden
+            Return Reveal(hidden).Replace(ChrW(&H200B), "")
         End Get
         Set(ByVal value As String)
             MyBase.SelectedText = value

@@ -52,17 +52,25 @@ Public Class KeysTests
     <Fact>
     Public Sub CopyAndCutLeaveTheLinksHiddenCommandsOut()
         Open()
-        _box.Text = "1-  CA1501#ss:CA1501 Y 16JUN PEKSHA 1#  DS# YA#fd:CA1501*16JUN#" & TrgCode
+        ' An availability line as the replies show it: tokens with their commands hidden behind.
+        _box.Text = "1-  "
+        _box.SelectionStart = _box.TextLength
+        _box.InsertLink("CA1501", "ss:CA1501 Y 16JUN PEKSHA 1#")
+        _box.AppendText("  DS# ")
+        _box.SelectionStart = _box.TextLength
+        _box.InsertLink("YA", "fd:CA1501*16JUN#")
+        _box.AppendText(TrgCode)
         _box.SelectAll()
         _mw.RTCopy()
         Assert.Equal("1-  CA1501  DS# YA" & ChrW(16), Clipboard.GetText())
         _box.Select(0, 10)
         _mw.RTCut()
         Assert.Equal("1-  CA1501", Clipboard.GetText())
-        Assert.StartsWith("#ss:", _box.Text)
         _box.SelectionStart = _box.TextLength
         _mw.RTPaste()
-        Assert.EndsWith(TrgCode & "1-  CA1501", _box.Text)
+        _box.SelectAll()
+        _mw.RTCopy()
+        Assert.Equal("  DS# YA" & ChrW(16) & "1-  CA1501", Clipboard.GetText())
     End Sub
 
     <Fact>
