@@ -70,7 +70,7 @@ Public Class StartTests
             Dim t As Thread = AppFolder.Start()
 
             ' The prompt, answered with its default button, Yes (as Enter does).
-            Dim yes As Button = AppFolder.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).Select(Function(f) TryCast(f.AcceptButton, Button)).FirstOrDefault(Function(b) b IsNot Nothing AndAlso b.Text = "Yes"))
+            Dim yes As Button = AppFolder.WaitFor(AddressOf YesButton)
             Assert.NotNull(yes)
             yes.Invoke(Sub() yes.PerformClick())
             Dim updater As String = AppFolder.WaitFor(Function() Directory.GetDirectories("/proc").FirstOrDefault(Function(p) CommandLine(p).Contains(Path.GetFileName(dir)) AndAlso CommandLine(p).Contains("ClientAutoUpdate.exe")))
@@ -82,6 +82,15 @@ Public Class StartTests
             web.Kill()
         End Try
     End Sub
+
+    ''' <summary>The Yes button of a message box on screen (the window's thread may change the form list meanwhile).</summary>
+    Private Shared Function YesButton() As Button
+        Try
+            Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).Select(Function(f) TryCast(f.AcceptButton, Button)).FirstOrDefault(Function(b) b IsNot Nothing AndAlso b.Text = "Yes")
+        Catch ex As InvalidOperationException
+            Return Nothing
+        End Try
+    End Function
 
     Private Shared Function CommandLine(ByVal proc As String) As String
         Try
