@@ -108,9 +108,18 @@ Public Class RichtextboxEx
         End Set
     End Property
 
+    ''' <summary>
+    ''' The font of the selection; Nothing when it has none, as Windows answers for mixed fonts.
+    ''' Mono's getter throws where its caret sits on a line it split without a format of its own
+    ''' (after a new line typed at the end), and the key handlers read it on every key.
+    ''' </summary>
     Public Shadows Property SelectionFont As Font
         Get
-            Return MyBase.SelectionFont
+            Try
+                Return MyBase.SelectionFont
+            Catch ex As NullReferenceException
+                Return Nothing
+            End Try
         End Get
         Set(ByVal value As Font)
             MyBase.SelectionFont = value
@@ -169,9 +178,15 @@ Public Class RichtextboxEx
         End Set
     End Property
 
+    ''' <summary>
+    ''' The selection as RichEdit gives it, hidden characters included; without the zero-width spaces
+    ''' that keep Text's positions, which a copy would carry along to the clipboard.
+    ''' </summary>
     Public Overrides Property SelectedText() As String
         Get
-            Return Reveal(MyBase.SelectedText)
+            Dim hidden As String = MyBase.SelectedText
+            If hidden Is Nothing OrElse hidden.IndexOf(ChrW(&HDB40)) < 0 Then Return hidden
+            Return Reveal(hidden).Replace(ChrW(&H200B), "")
         End Get
         Set(ByVal value As String)
             MyBase.SelectedText = value

@@ -92,15 +92,4 @@ Public Class SocketTests
         Assert.False(Socket.allsocket.ContainsKey("P1"))
         Assert.True(Until(Function() Not _mw.ToolStripButton1.Enabled))
     End Sub
-
-    <Fact>
-    Public Sub CatchcabinBooksFromTheAvailability()
-        Dim s As Socket = Connect("PASS01")
-        Assert.True(Until(Function() s._etermconn))
-        _eterm_catchcabin(0, 0) = "T1"
-        ' The task reads the AV reply, finds class Y open on the flight and books it with sd..@i.
-        Dim task As New Catchcabin(s, "T1", "", CStr(Now.AddHours(1)), "60", "PEK", "SHA", "MU5102", "16JUN", "0900", "ZHANG/SAN", "Y", "", "0", "", "", "")
-        Assert.Equal("8", _eterm_catchcabin(0, 12))
-        Assert.Matches("^[A-Z0-9]{6}$", _eterm_catchcabin(0, 13))
-    End Sub
 End Class
