@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.Net.Sockets
 
 ''' <summary>Finds the checkout and starts the stand-ins of stubs/ for a test.</summary>

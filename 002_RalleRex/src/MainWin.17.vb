@@ -1,6 +1,3 @@
-'GAP: skeleton, to be written
-Imports System.Runtime.InteropServices
-
 Partial Public Class MainWin
     Inherits System.Windows.Forms.Form
 

@@ -6,7 +6,6 @@
 ' openssl beside the exe when missing).
 '   EtermHost.exe <port> <TLS port> [data file]
 ' Framing: see Session.vb.
-Imports System.Diagnostics
 Imports System.Net
 Imports System.Net.Security
 Imports System.Net.Sockets

@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.Security.Cryptography
 Imports Microsoft.Win32
 Imports ClientAutoUpdate

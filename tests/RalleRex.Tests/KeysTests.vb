@@ -1,5 +1,3 @@
-Imports System.Drawing
-Imports System.Diagnostics
 Imports RalleRex
 
 ''' <summary>The terminal's keys, editing, history, command hints and font settings.</summary>

@@ -1,5 +1,3 @@
-Imports System.Diagnostics
-Imports System.Drawing
 Imports RalleRex
 
 ''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>

@@ -1,5 +1,4 @@
 Imports System.Configuration
-Imports System.Diagnostics
 Imports System.Reflection
 Imports System.Xml.Linq
 Imports RalleRex
