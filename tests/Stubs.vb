@@ -35,4 +35,14 @@ Public Module Stubs
         Next
         Return p
     End Function
+
+    ''' <summary>Pumps the window messages (where the program's callbacks run) until done, or ms pass.</summary>
+    Public Function Until(ByVal done As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        While Not done() And sw.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return done()
+    End Function
 End Module

@@ -17,15 +17,6 @@ Public Class KeysTests
         h = _box.Handle
     End Sub
 
-    Private Shared Function Until(ByVal done As Func(Of Boolean), Optional ByVal ms As Integer = 15000) As Boolean
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        While Not done() And sw.ElapsedMilliseconds < ms
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return done()
-    End Function
-
     ''' <summary>The text after the last prompt marker.</summary>
     Private Function Command() As String
         Return Mid(_box.Text, InStrRev(_box.Text, TrgCode) + 1)

@@ -27,16 +27,6 @@ Public Class SocketTests
         Return _socket
     End Function
 
-    ''' <summary>Pumps the window's messages (the socket's callbacks) until done or 15 s.</summary>
-    Private Shared Function Until(ByVal done As Func(Of Boolean)) As Boolean
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        While Not done() And sw.ElapsedMilliseconds < 15000
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return done()
-    End Function
-
     <Fact>
     Public Sub SignsInAndShowsAReplyFormatted()
         Dim s As Socket = Connect("PASS01")

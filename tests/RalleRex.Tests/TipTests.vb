@@ -58,15 +58,6 @@ Public Class TipTests
         GetType(MainWin).GetMethod("showtooltip_efly", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_mw, {_mw.RichtextboxEx1})
     End Sub
 
-    Private Shared Function Until(ByVal done As Func(Of Boolean)) As Boolean
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        While Not done() And sw.ElapsedMilliseconds < 15000
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return done()
-    End Function
-
     <Fact>
     Public Sub FareReplyFillsTheTipAndTheList()
         File.Delete("airlineprice.html")
@@ -106,15 +97,6 @@ Public Class QuickBookTests
         _host.Kill()
         _mw.Dispose()
     End Sub
-
-    Private Shared Function Until(ByVal done As Func(Of Boolean)) As Boolean
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        While Not done() And sw.ElapsedMilliseconds < 15000
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return done()
-    End Function
 
     <Fact>
     Public Sub BookingSendsTheSegmentsAndPassengers()
