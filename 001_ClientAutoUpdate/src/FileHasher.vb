@@ -59,9 +59,11 @@ Module FileHasher
             End Using
             ProgressBar1.Value = 100
             lblStatus.Text = "Downloaded " & strTargetFile
+            lblStatus.Refresh()
             Return True
         Catch ex As Exception
             lblStatus.Text = "Download failed: " & ex.Message
+            lblStatus.Refresh()
             If File.Exists(strPath) Then File.Delete(strPath)
             Return False
         End Try

@@ -134,7 +134,10 @@ Public Class Form1
             Dim proUpdate As System.Diagnostics.Process = New System.Diagnostics.Process
             proUpdate.StartInfo.FileName = "msiexec"
             proUpdate.StartInfo.Arguments = "/package """ & strMSILoc & "\" & strTargetFile & """ /quiet " & strMSIParams
+            ' Mono splits a command line by shell rules, where a backslash escapes the next character.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then proUpdate.StartInfo.Arguments = proUpdate.StartInfo.Arguments.Replace("\", "\\")
             lblStatus.Text = "Installing Update " & strTargetFile & " ..."
+            lblStatus.Refresh()
             ProgressBar1.Value = 0
             proUpdate.Start()
             While Not proUpdate.HasExited
@@ -143,6 +146,7 @@ Public Class Form1
             Me.Refresh()
         Catch
             lblStatus.Text = "Installing Update Failed"
+            lblStatus.Refresh()
         End Try
     End Sub
 

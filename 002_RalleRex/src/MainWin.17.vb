@@ -11,10 +11,12 @@ Partial Public Class MainWin
     Private startpath As String = Application.StartupPath
 
     ''' <summary>
-    ''' Form1_Load queues the update check on a pool thread under this name.
+    ''' Form1_Load queues the update check on a pool thread under this name. The check and its
+    ''' prompt run on the window's thread, as tryconnecteterm does: two threads must not drive the
+    ''' display at once.
     ''' </summary>
     Private Sub CheckVer(ByVal state As Object)
-        checkversion()
+        Me.Invoke(New MethodInvoker(AddressOf checkversion))
     End Sub
 
     ''' <summary>
