@@ -553,6 +553,8 @@ Partial Public Class MainWin
         SyncLock TabControl1
             ' The first three tabs are fixed. Only tabs from index 3 on close on double-click.
             If selindex > 2 Then
+                ' As in 关闭: the terminal's tab is selected first, for Mono.
+                TabControl1.SelectedIndex = 0
                 TabControl1.TabPages.RemoveAt(selindex)
                 RichtextboxEx1.Focus()
             End If

@@ -243,12 +243,12 @@ Public Class QuickBook
         For i = 0 To ListView1.Items.Count - 1
             For k = 0 To ListView2.Items.Count - 1
                 ' optr holds the first two characters of the flight number, so each of those
-                ' prefixes is handled once.
+                ' prefixes gets every passenger's ID once.
                 If optr.Contains(Strings.Left(ListView1.Items(i).SubItems(0).Text, 2)) = False Then
-                    tmpstr = "ssr foid " + Strings.Left(ListView1.Items(i).SubItems(0).Text, 2) + " HK/NI" + ListView2.Items(k).SubItems(1).Text + "/P" & k + 1 & vbCr
-                    optr.Add(Strings.Left(ListView1.Items(i).SubItems(0).Text, 2))
+                    tmpstr = tmpstr + "ssr foid " + Strings.Left(ListView1.Items(i).SubItems(0).Text, 2) + " HK/NI" + ListView2.Items(k).SubItems(1).Text + "/P" & k + 1 & vbCr
                 End If
             Next
+            optr.Add(Strings.Left(ListView1.Items(i).SubItems(0).Text, 2))
         Next
 
         nmstr = "nm" + nmstr + vbCr

@@ -60,12 +60,10 @@ Public Class RichtextboxEx
             Return Unhide(Windowslines(MyBase.Rtf))
         End Get
         Set(ByVal value As String)
+            ' RichEdit takes the last paragraph mark as the end of the text; Mono makes a line of it,
+            ' so it is left out here (taking the line away afterwards breaks Mono's later inserts).
+            If OnMono Then value = System.Text.RegularExpressions.Regex.Replace(value, "\\par\s*}\s*$", "}")
             MyBase.Rtf = Escaped(Hide(value))
-            ' RichEdit takes the last paragraph mark as the end of the text; Mono makes a line of it.
-            If System.Text.RegularExpressions.Regex.IsMatch(value, "\\par\s*}\s*$") And Me.Text.EndsWith(vbLf) Then
-                Me.Select(Me.TextLength - 1, 1)
-                Me.SelectedText = ""
-            End If
         End Set
     End Property
 
@@ -195,12 +193,14 @@ Public Class RichtextboxEx
 
     ''' <summary>
     ''' Mono gives appended text the colour and font set at the caret, but not right after hidden
-    ''' text: there they are given here.
+    ''' text: there they are given here. A lone CR is a line break, as in RichEdit.
     ''' </summary>
     Public Shadows Sub AppendText(ByVal text As String)
         Dim start As Integer = Me.TextLength
         Dim hidden As Boolean = _hiddenend And Me.SelectionStart = start
         _hiddenend = False
+        ' RichEdit takes a lone CR as a line break; Mono's box only LF.
+        If OnMono Then text = System.Text.RegularExpressions.Regex.Replace(text, "\r(?!\n)", vbLf)
         MyBase.AppendText(text)
         If hidden Then
             Me.Select(start, Me.TextLength - start)

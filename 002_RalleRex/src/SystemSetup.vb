@@ -252,6 +252,7 @@ Public Class SystemSetup
                     End If
                     If _etermconfig(i, 0) = Trim(confignametxt.Text) Then
                         MsgBox("已存在此配置名," & Trim(confignametxt.Text) & "!")
+                        des.EncryptFile(Application.StartupPath & "\config.ini")
                         Exit Sub
                     End If
                     position += 1

@@ -34,7 +34,7 @@ Public Class FileHasherTests
             key.SetValue("MSIURI", "http://127.0.0.1:" & port & "/Setup.msi")
             key.SetValue("MSILocation", target)
             key.SetValue("MSIHash", Md5Hex(package).ToLower())
-            key.SetValue("MSIParams", "REINSTALL=ALL")
+            key.SetValue("MSIParams", "TARGETDIR=C:\Apps REINSTALL=ALL")
             key.DeleteSubKeyTree("Updated", False)
         End Using
         Dim log As String = Path.Combine(work, "msiexec.log")
@@ -50,7 +50,7 @@ Public Class FileHasherTests
         Assert.Equal(package, File.ReadAllBytes(Path.Combine(target, "Setup.msi")))
         Dim lines As String() = File.ReadAllLines(log)
         Assert.Single(lines)
-        Assert.Equal({"installed", target & "\Setup.msi", "REINSTALL=ALL"}, lines(0).Split(ControlChars.Tab).Skip(1).ToArray())
+        Assert.Equal({"installed", target & "\Setup.msi", "TARGETDIR=C:\Apps REINSTALL=ALL"}, lines(0).Split(ControlChars.Tab).Skip(1).ToArray())
 
         run()
         Assert.Single(File.ReadAllLines(log))

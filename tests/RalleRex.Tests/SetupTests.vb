@@ -42,6 +42,12 @@ Public Class SetupTests
         Assert.Equal("127.0.0.1", Profile("本地", "SERVER_IP"))
         Assert.Equal("agent", Profile("本地", "USERNAME"))
         Assert.Equal("", New Cini(configini).ReadValue("本地", "SERVER_IP"))
+        ' The same name again is refused, and config.ini stays encrypted.
+        form.Button1.PerformClick()
+        form.confignametxt.Text = "本地"
+        form.Button3.PerformClick()
+        Assert.Equal("已存在此配置名,本地!", boxes.Texts.Last())
+        Assert.Equal("", New Cini(configini).ReadValue("本地", "SERVER_IP"))
 
         form.TabControl1.SelectedIndex = 0
         Dim list As New SystemSetup

@@ -42,6 +42,18 @@ Public Class SocketTests
     End Sub
 
     <Fact>
+    Public Sub PromptsStandOnLinesOfTheirOwn()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        s.sendcmd("RT HX1234", 0)
+        Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("QTB")))
+        ' The booking's last line, the QTE/QTB links and the prompt; then 清屏's new prompt.
+        Assert.Matches("T3T2\n +\[QTE[^\n]*\n" & Text.RegularExpressions.Regex.Escape(TrgCode) & "$", _mw.RichtextboxEx1.Text)
+        _mw.crlfun()
+        Assert.EndsWith(TrgCode & vbLf & TrgCode, _mw.RichtextboxEx1.Text)
+    End Sub
+
+    <Fact>
     Public Sub RefusesAWrongPassword()
         Dim s As Socket = Connect("WRONG")
         Assert.True(Until(Function() Not Socket.allsocket.ContainsKey("P1")))

@@ -40,6 +40,14 @@ Public Class StartTests
                      Assert.Equal("PEK", Module1._eterm_catchcabin(0, 4))
                      Assert.Equal("110101199001011234", Module1.iddata.Tables("idtable").Rows(0)(1))
                      Assert.Equal("P1(127.0.0.1)", w.ToolStripSplitButton1.DropDownItems(0).Text)
+                     ' A double-click closes the last added tab.
+                     w.TabControl1.TabPages.Add("LCC分销系统")
+                     w.TabControl1.TabPages.Add("LCC分销系统")
+                     w.TabControl1.SelectedIndex = 4
+                     w.TabControl1.TabPages(4).Controls.Add(New TextBox)
+                     w.TabControl1.TabPages(4).Controls(0).Focus()
+                     GetType(MainWin).GetMethod("TabControl1_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(w, {w.TabControl1, EventArgs.Empty})
+                     Assert.Equal(4, w.TabControl1.TabCount)
                      Module1.Tabpage1Title = "P1"
                      w.RichtextboxEx1.AppendText("AV PEKSHA")
                      w.WindowState = FormWindowState.Normal

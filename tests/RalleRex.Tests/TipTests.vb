@@ -112,6 +112,9 @@ Public Class QuickBookTests
             book.passengertxt.Text = "ZHANG/SAN"
             book.idtxt.Text = "110101199001011234"
             SmsTests.Click(book.Button3)
+            book.passengertxt.Text = "LI/SI"
+            book.idtxt.Text = "110101199202022345"
+            SmsTests.Click(book.Button3)
             SmsTests.Click(book.Button6)
         End Using
         ' The host answers the ss/nm/ssr/osi/tk..@i lines with a booking code; rt shows what it holds.
@@ -119,7 +122,8 @@ Public Class QuickBookTests
         Dim code As String = Text.RegularExpressions.Regex.Match(_mw.RichtextboxEx1.Text, "(\w{6}) -EOT SUCCESSFUL").Groups(1).Value
         _mw.startsocket.sendcmd("rt" & code, 0)
         Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("TK TL/0600/20DEC/PEK123")))
-        Dim rt As String = _mw.RichtextboxEx1.Text.Substring(_mw.RichtextboxEx1.Text.LastIndexOf("1.ZHANG/SAN " & code))
-        Assert.Matches("CA1501 Y .*20DEC  PEKSHA HK1.*SSR FOID CA HK/NI110101199001011234/P1.*OSI YY CTCT 13800138000", rt.Replace(vbLf, " "))
+        Dim rt As String = _mw.RichtextboxEx1.Text.Substring(_mw.RichtextboxEx1.Text.LastIndexOf("1.ZHANG/SAN 2.LI/SI " & code))
+        ' Every passenger's ID goes out.
+        Assert.Matches("CA1501 Y .*20DEC  PEKSHA HK2.*SSR FOID CA HK/NI110101199001011234/P1.*SSR FOID CA HK/NI110101199202022345/P2.*OSI YY CTCT 13800138000", rt.Replace(vbLf, " "))
     End Sub
 End Class
