@@ -137,6 +137,23 @@ Public Class ReceiptHostTests
         Assert.Equal("1000000006", nowno)
     End Sub
 
+    <Fact>
+    Public Sub ItineraryPageComesFromTheStylesheetItsHrefNamesBesideTheExe()
+        invoicelang = "英文"
+        invoiceformat = "国航"
+        Call New Receiptdata().querydata("R", "行程单:电子客票", "", "999-1234567890", mw)
+        Pump(Function() mw.ListView1.Items.Count > 0)
+        Dim reply As String = mw.ListView1.Items(0).SubItems(1).Text
+        Dim href As String = Text.RegularExpressions.Regex.Match(reply, "href='([^']*)'").Groups(1).Value
+        Assert.Equal("CA\ItinBSPENG.xsl", href)
+        Dim xsl As New Xml.Xsl.XslCompiledTransform()
+        xsl.Load(Path.Combine(Path.GetDirectoryName(GetType(MainWin).Assembly.Location), href.Replace("\", Path.DirectorySeparatorChar)))
+        Dim page As New StringWriter()
+        xsl.Transform(Xml.XmlReader.Create(New StringReader(reply)), Nothing, page)
+        Assert.Contains("NAME: ZHANG/SAN", page.ToString())
+        Assert.Contains("FLIGHTNO: 1501", page.ToString())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         sock.client_close(False)
         mw.Dispose()
