@@ -82,11 +82,12 @@ Partial Public Class DetrPrint
     ''' Takes a ticket display (from querydata2, or the host's reply to "detr:tn/" that the
     ''' connection hands over) to the form that asked. The offline form lists each ticket; a PNR
     ''' query gives "ticket,,display" entries joined by "##,". The main window fills its offline
-    ''' receipt panel. A reply without a passenger line is the host's refusal and is shown as it is.
+    ''' receipt panel. A reply without a passenger line is the host's refusal and is shown as it is;
+    ''' none (an unknown PNR, which querydata2 has told of already) shows nothing.
     ''' </summary>
     Private Sub GetDetrResult(ByVal result As String)
         If InStr(result, "PASSENGER:", CompareMethod.Text) = 0 Then
-            MsgBox(result)
+            If result <> "" Then MsgBox(result)
             Exit Sub
         End If
         If Not _op Is Nothing Then

@@ -788,7 +788,7 @@ Partial Public Class Receiptdata
         Dim byticket As String = ""
         byticket = "" + Chr(30) + "DETR:TN/" & tn & Chr(13)
         byticket = byticket + "ISSUED BY: " & ISSUEDBY.PadRight(26) + "ORG/DST: " & boardcity(0) & "/" & offcity(UBound(offcity)) & Microsoft.VisualBasic.Space(17) & ET & Chr(13)
-        byticket = byticket + "E/R: " & ER & Chr(13)
+        byticket = byticket + "E/R: " & ER & " " & Chr(13)
         byticket = byticket + "TOUR CODE: " + Microsoft.VisualBasic.Space(51) + TOURNO.PadRight(17) + Chr(13)
         byticket = byticket + "PASSENGER: " & NAME & Chr(13)
         byticket = byticket + "EXCH: " & exchangetkt.PadRight(30) & "CONJ TKT: " & CONJTKT & Chr(13)

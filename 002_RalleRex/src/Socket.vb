@@ -260,7 +260,8 @@ Public Class Socket
         ElseIf TypeOf target Is Catchcabin Then
             CType(target, Catchcabin).ccresult = text
         ElseIf TypeOf target Is DetrPrint Then
-            CType(target, DetrPrint).detrresult(text)
+            ' The ticket display without the prompt byte, which its parsing would keep in the ticket number.
+            CType(target, DetrPrint).detrresult(Replace(text, ChrW(16), ""))
         ElseIf TypeOf target Is CmdTask Then
             ' The task's grid gets a row: the command and the reply's lines (13 columns at most),
             ' without the "," and "^" that rsaddline splits on.

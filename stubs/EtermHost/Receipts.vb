@@ -66,7 +66,10 @@ Public Module Receipts
             Case "VTINV "
                 Return "<Response><Method>8</Method><TKT>" & Seal("ITTN " & ittn & " TKTN " & Dashed(ticket.Number) & " VOID OK" & vbLf, Key8) & "</TKT></Response>"
             Case Else
-                Return "<Response><Method>8</Method><TKT>" & Seal(Receipt(ticket, ittn), Key8) & "</TKT></Response>"
+                ' The international receipt (PRIINV) carries the price given after the number: "},<price>".
+                Dim price As Match = Regex.Match(command, "\},([\d.]+)$")
+                Dim fare As String = If(price.Success, Val(price.Groups(1).Value).ToString("0.00", Globalization.CultureInfo.InvariantCulture), ticket.Fare)
+                Return "<Response><Method>8</Method><TKT>" & Seal(Receipt(ticket, ittn, fare), Key8) & "</TKT></Response>"
         End Select
     End Function
 
@@ -82,15 +85,15 @@ Public Module Receipts
                "<FCS><FC>" & t.From & " " & airline & " " & t.[To] & " " & t.Fare & "CNY" & t.Fare & "END</FC></FCS>" &
                "<FARES><TICKETFARE><AMOUNT>" & t.Fare & "</AMOUNT><CURRENCY>CNY</CURRENCY></TICKETFARE>" &
                "<TAX><AMOUNT>" & t.TaxCN & "CN</AMOUNT><CURRENCY>CNY</CURRENCY></TAX><TAX><AMOUNT>" & t.TaxYQ & "YQ</AMOUNT><CURRENCY>CNY</CURRENCY></TAX>" &
-               "<TOTALFARE><AMOUNT>" & Total(t) & "</AMOUNT><CURRENCY>CNY</CURRENCY></TOTALFARE></FARES><FPS><PAYMENTTYPE>CASH</PAYMENTTYPE></FPS>"
+               "<TOTALFARE><AMOUNT>" & Total(t, t.Fare) & "</AMOUNT><CURRENCY>CNY</CURRENCY></TOTALFARE></FARES><FPS><PAYMENTTYPE>CASH</PAYMENTTYPE></FPS>"
     End Function
 
-    ''' <summary>The receipt's printed lines: number, passenger, flight, fare and ticket.</summary>
-    Private Function Receipt(ByVal t As Ticket, ByVal ittn As String) As String
+    ''' <summary>The receipt's printed lines: number, passenger, flight, fare (and the total with it) and ticket.</summary>
+    Private Function Receipt(ByVal t As Ticket, ByVal ittn As String, ByVal fare As String) As String
         Return "ITTN: " & ittn & vbLf &
                " " & t.Passenger.PadRight(16) & t.Pnr & vbLf &
                "  " & t.From & "-" & t.[To] & "  " & t.Flight.PadRight(8) & t.Cls.PadRight(2) & t.Day.PadRight(6) & t.Departs & vbLf &
-               "  FARE CNY " & t.Fare & "  TAX CNY " & t.TaxCN & "CN  CNY " & t.TaxYQ & "YQ  TOTAL CNY " & Total(t) & vbLf &
+               "  FARE CNY " & fare & "  TAX CNY " & t.TaxCN & "CN  CNY " & t.TaxYQ & "YQ  TOTAL CNY " & Total(t, fare) & vbLf &
                "    " & Dashed(t.Number) & vbLf
     End Function
 
@@ -110,8 +113,8 @@ Public Module Receipts
         Return If(t.Refunded, "REFUNDED", "OPEN")
     End Function
 
-    Private Function Total(ByVal t As Ticket) As String
-        Return (Val(t.Fare) + Val(t.TaxCN) + Val(t.TaxYQ)).ToString("0.00", Globalization.CultureInfo.InvariantCulture)
+    Private Function Total(ByVal t As Ticket, ByVal fare As String) As String
+        Return (Val(fare) + Val(t.TaxCN) + Val(t.TaxYQ)).ToString("0.00", Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Private Function Dashed(ByVal number As String) As String

@@ -117,13 +117,23 @@ Public Class ReceiptHostTests
             Dim h As IntPtr = op.Handle
             Dim byticket As New DetrPrint("9991234567890", "", op, sock, "方式1")
             Assert.Equal("ZHANG/SAN", op.passname.Text)
+            Assert.Equal("NON-END", op.ei.Text)
             Assert.Equal("CA1501", op.flight0.Text)
             Assert.Equal("999-1234567890", op.tnumber.Text)
             op.ListView1.Items.Clear()
             op.tnumber.Items.Clear()
             Dim bypnr As New DetrPrint("HX1234", "", op, sock, "PNR")
             Assert.Equal({"9991234567890", "9991234567891"}, op.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+            ' An unknown PNR: its message, and no other box.
+            Using boxes As New MsgBoxAnswers
+                Dim unknown As New DetrPrint("HX9999", "", op, sock, "PNR")
+                Assert.Equal({"请提供正确的票号或PNR!"}, boxes.Texts)
+            End Using
         End Using
+        ' The 3in1 tab by the host's DETR reply (方式2).
+        Dim bydetr As New DetrPrint("9991234567890", "", mw, sock, "方式2")
+        Pump(Function() mw.tnumber.Text <> "")
+        Assert.Equal("999-1234567890", mw.tnumber.Text)
         Assert.Equal("TICKET NUMBER 9990000000000 NOT FOUND", New Receiptdata().querydata2("R", "行程单:电子客票", "", "999-0000000000", Nothing))
     End Sub
 
@@ -135,6 +145,9 @@ Public Class ReceiptHostTests
         Assert.Contains("ITTN: 1000000005", mw.ListView1.Items(0).SubItems(1).Text)
         Assert.Contains("LI/SI", mw.ListView1.Items(0).SubItems(1).Text)
         Assert.Equal("1000000006", nowno)
+        Call New Receiptdata().querydata("R", "打印国际报销凭证", nowno, "999-1234567890", mw, "3000")
+        Pump(Function() mw.ListView1.Items.Count > 1)
+        Assert.Contains("FARE CNY 3000.00", mw.ListView1.Items(1).SubItems(1).Text)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
