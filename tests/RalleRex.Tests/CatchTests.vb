@@ -67,7 +67,8 @@ Public Class CatchTests
             GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mw.Timer1, {EventArgs.Empty})
             Assert.Equal("8", Outcome(cid))
             Assert.Equal("HX1234", tasks.ReadValue(cid, "PREPNRNO"))
-            Assert.Contains(vbTab & "13900000001" & vbTab & "HX1234抓位成功!【民航信息】", Outcome(Function() If(File.Exists(record), File.ReadAllText(record), "")))
+            ' The record is the class's: wait for this task's own line, not for another test's notice.
+            Assert.Contains(vbTab & "13900000001" & vbTab & "HX1234抓位成功!【民航信息】", Outcome(Function() If(File.Exists(record), String.Concat(File.ReadAllLines(record).Where(Function(l) l.Contains(vbTab & "13900000001" & vbTab))), "")))
         End Using
     End Sub
 
