@@ -120,10 +120,10 @@ Public Class Form1
         RegistryUpdateArea = key.CreateSubKey(System.Configuration.ConfigurationManager.AppSettings.Item("RegistryUpdateArea"))
 
         Try
-            RegistryUpdateArea.SetValue("URI", System.Configuration.ConfigurationManager.AppSettings.Item("MSIURIRegValue"))
-            RegistryUpdateArea.SetValue("Location", System.Configuration.ConfigurationManager.AppSettings.Item("MSILocRegvalue"))
-            RegistryUpdateArea.SetValue("Hash", System.Configuration.ConfigurationManager.AppSettings.Item("MSIHashRegValue"))
-            RegistryUpdateArea.SetValue("Params", System.Configuration.ConfigurationManager.AppSettings.Item("MSIParamsRegValue"))
+            RegistryUpdateArea.SetValue("URI", strMSIURI)
+            RegistryUpdateArea.SetValue("Location", strMSILoc)
+            RegistryUpdateArea.SetValue("Hash", strMSIHash)
+            RegistryUpdateArea.SetValue("Params", strMSIParams)
         Catch
         End Try
         RegistryUpdateArea.Close()

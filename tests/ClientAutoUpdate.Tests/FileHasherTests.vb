@@ -55,7 +55,8 @@ Public Class FileHasherTests
         run()
         Assert.Single(File.ReadAllLines(log))
         Using updated As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\ClientAutoUpdate\Updated")
-            Assert.Equal("MSIURI", updated.GetValue("URI"))
+            Assert.Equal({"http://127.0.0.1:" & port & "/Setup.msi", target, Md5Hex(package).ToLower(), "TARGETDIR=C:\Apps REINSTALL=ALL"},
+                         {updated.GetValue("URI"), updated.GetValue("Location"), updated.GetValue("Hash"), updated.GetValue("Params")})
         End Using
     End Sub
 
