@@ -14,12 +14,13 @@ Public Class CmdTask
     Public tempstr As String = ""
     Private timesum As Int32
     Public tempi As Integer
-    Private _cmdlist As Integer()
+    Private _cmdlist As String()
 
     Public Sub New(ByVal _bindconfig As Socket, ByVal cmdlist As String(), ByVal tp As TabPage, ByVal _mainwin As MainWin)
         allowexec = True
         bindconfig = _bindconfig
         nowtp = tp
+        _cmdlist = cmdlist
         Me.taskTimer.Enabled = True
         Me.taskTimer.Interval = 1000
         ' Keyed by hash code. Dispose removes the entry with the same key, and Hashtable.Add
@@ -60,7 +61,9 @@ Public Class CmdTask
     End Sub
 
     Public Sub ContinueTask()
-        ' Resumes at tempi, so the command that was pending is sent again.
+        ' Resumes at tempi, so the command that was pending is sent again. The timer that the
+        ' constructor's Dispose stopped runs again for the wait, and stops at the end.
+        taskTimer.Enabled = True
         For i As Integer = tempi To _cmdlist.Count - 1
             If Trim(_cmdlist(i)) <> "" Then
                 timesum = 0
@@ -75,6 +78,7 @@ Public Class CmdTask
                 End If
             End If
         Next
+        taskTimer.Enabled = False
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

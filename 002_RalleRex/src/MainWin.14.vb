@@ -87,9 +87,9 @@ Partial Public Class MainWin
                 TabControl1.SelectedIndex = TabControl1.TabCount - 1
                 wb1.Dock = DockStyle.Fill
                 wb1.ScriptErrorsSuppressed = True
-                ' Script on the loaded page can reach this form's public members through
-                ' window.external.
-                wb1.ObjectForScripting = Me
+                ' An outside site gets no scripting object, so its script cannot reach this form's
+                ' members through window.external.
+                wb1.ObjectForScripting = Nothing
                 wb1.DocumentText = "正在打开网页,请稍候!"
                 wb1.Focus()
                 wb1.Visible = True
@@ -318,10 +318,11 @@ Partial Public Class MainWin
                     ' Encoding.Default is the system ANSI code page, so Chinese text is written in
                     ' the local code page, not UTF-8.
                     Dim sw As New StreamWriter(fs, System.Text.Encoding.Default)
-                    ' Every cell is appended with a tab and no row breaks, so the file holds a
-                    ' single line that starts with a tab.
+                    ' Every cell is appended with a tab, and each row is a line of its own that
+                    ' starts with a tab.
                     sb.Append(vbTab)
                     For i = 0 To rsdata.Rows.Count - 2
+                        If i > 0 Then sb.Append(vbCrLf & vbTab)
                         For b = 0 To rsdata.ColumnCount - 1
                             sb.Append(rsdata.Rows(i).Cells(b).Value & vbTab)
                         Next

@@ -50,6 +50,15 @@ Public Class CmdTaskTests
             Assert.Equal({"i", "AV PEKSHA/16JUN", "DETR:TN/9991234567890", "RT HX1234"}, win.rsdata.Rows.Cast(Of DataGridViewRow).Take(4).Select(Function(r) CStr(r.Cells(0).Value)))
             Assert.Contains("MU5102", CStr(win.rsdata.Rows(1).Cells(4).Value))
 
+            ' The finished task resumes at a given command and runs the rest of its list again.
+            Dim task As CmdTask = Field("ctclass")
+            task.tempi = 1
+            task.ContinueTask()
+            While win.rsdata.RowCount < 7 And sw.ElapsedMilliseconds < 40000
+                Application.DoEvents()
+            End While
+            Assert.Equal({"DETR:TN/9991234567890", "RT HX1234"}, win.rsdata.Rows.Cast(Of DataGridViewRow).Skip(4).Take(2).Select(Function(r) CStr(r.Cells(0).Value)))
+
             ' A finished task has left Alltasks, so that 停止任务 stops a second, longer one part way.
             Assert.Empty(CmdTask.Alltasks)
             CType(Field("cmdtext"), RichTextBox).Text = String.Join(vbLf, Enumerable.Repeat("RT HX1234", 200))
@@ -80,7 +89,7 @@ Public Class CmdTaskTests
             [Call]("ExportRst")
             Assert.Equal("导出" & Path.Combine(work, name) & "成功！", boxes.Texts.Last())
         Next
-        Assert.Equal(vbTab & "CA1501" & vbTab & "PEK" & vbTab & "SHA" & StrDup(11, vbTab) & "MU5101" & StrDup(12, vbTab) & "M" & vbTab, File.ReadAllText(Path.Combine(work, "r.txt")))
+        Assert.Equal(vbTab & "CA1501" & vbTab & "PEK" & vbTab & "SHA" & StrDup(11, vbTab) & vbCrLf & vbTab & "MU5101" & StrDup(12, vbTab) & "M" & vbTab, File.ReadAllText(Path.Combine(work, "r.txt")))
         For Each name As String In {"r.xls", "r.xlsx"}
             Dim sheet As ISheet = WorkbookFactory.Create(Path.Combine(work, name)).GetSheetAt(0)
             Assert.Equal({"A", "CA1501", "MU5101"}, {0, 1, 2}.Select(Function(r) sheet.GetRow(r).GetCell(0).StringCellValue))
