@@ -41,7 +41,7 @@ Public Class WebInfo
             _mainwin = mw
             _wb = wb
             ' Elapsed fires every 1000 ms on a pool thread, so timesum counts seconds from this
-            ' call on.
+            ' call on, until the page has been waited for.
             webinfoTimer.Interval = 1000
             webinfoTimer.Enabled = True
             ' The flag is cleared before sending so that sendwebbyte picks the non-LCC frames.
@@ -50,6 +50,7 @@ Public Class WebInfo
             receivepage("yunjia.html")
         Catch ex As Exception
         End Try
+        webinfoTimer.Enabled = False
     End Function
     ''' <summary>
     ''' Unlike DoYunJia, this does not start the timer. The flag must be set before sendwebbyte(1),
