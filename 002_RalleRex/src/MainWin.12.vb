@@ -246,15 +246,15 @@ Partial Public Class MainWin
             pipepos = InStr(taxstart + 1, utemp, "|", CompareMethod.Binary)
             ' Skip "TAX:" plus two more characters and drop "CNY". The last two characters become
             ' the tax type and the rest the amount, so "50.00YQ" shows as "50.00" and "YQ".
-            ctemp = Trim(Replace(Mid(utemp, taxstart + 6, pipepos - taxstart - 6), "CNY", ""))
+            If taxstart > 0 Then ctemp = Trim(Replace(Mid(utemp, taxstart + 6, pipepos - taxstart - 6), "CNY", ""))
             ' Each TAX: search starts after the previous one, so the taxes fill atax, ftax and
-            ' otax in the order they appear. The third is read only if present.
+            ' otax in the order they appear. Each is read only if present.
             taxstart2 = InStr(taxstart + 1, utemp, "TAX:", CompareMethod.Binary)
             pipepos = InStr(taxstart2 + 1, utemp, "|", CompareMethod.Binary)
-            stemp = Trim(Replace(Mid(utemp, taxstart2 + 6, pipepos - taxstart2 - 6), "CNY", ""))
+            If taxstart2 > 0 Then stemp = Trim(Replace(Mid(utemp, taxstart2 + 6, pipepos - taxstart2 - 6), "CNY", ""))
             taxstart3 = InStr(taxstart2 + 1, utemp, "TAX:", CompareMethod.Binary)
             pipepos = InStr(taxstart3 + 1, utemp, "|", CompareMethod.Binary)
-            If taxstart3 > 0 Then
+            If taxstart2 > 0 And taxstart3 > 0 Then
                 otemp = Trim(Replace(Mid(utemp, taxstart3 + 6, pipepos - taxstart3 - 6), "CNY", ""))
             End If
 
@@ -283,10 +283,10 @@ Partial Public Class MainWin
             .vab0.Text = ASfare(0)
             .vaa0.Text = ASTax(0)
             .fallow0.Text = FSTax(0)
-            .station2.Text = rline(1)
+            .station2.Text = rline(2)
             .fromz1.Text = sline(1)
             .fromc1.Text = sline(1)
-            .station3.Text = rline(2)
+            .station3.Text = rline(3)
             .carrier1.Text = aline(1)
             .flight1.Text = vabase(1)
             .class1.Text = vaabase(1)
@@ -295,10 +295,10 @@ Partial Public Class MainWin
             .vab1.Text = ASfare(1)
             .vaa1.Text = ASTax(1)
             .fallow1.Text = FSTax(1)
-            .station4.Text = rline(3)
+            .station4.Text = rline(4)
             .fromz2.Text = sline(2)
             .fromc2.Text = sline(2)
-            .station5.Text = rline(4)
+            .station5.Text = rline(5)
             .carrier2.Text = aline(2)
             .flight2.Text = vabase(2)
             .class2.Text = vaabase(2)
@@ -307,10 +307,10 @@ Partial Public Class MainWin
             .vab2.Text = ASfare(2)
             .vaa2.Text = ASTax(2)
             .fallow2.Text = FSTax(2)
-            .station6.Text = rline(5)
+            .station6.Text = rline(6)
             .fromz3.Text = sline(3)
             .fromc3.Text = sline(3)
-            .station7.Text = rline(6)
+            .station7.Text = rline(7)
             .carrier3.Text = aline(3)
             .flight3.Text = vabase(3)
             .class3.Text = vaabase(3)
@@ -319,20 +319,20 @@ Partial Public Class MainWin
             .vab3.Text = ASfare(3)
             .vaa3.Text = ASTax(3)
             .fallow3.Text = FSTax(3)
-            .station8.Text = rline(7)
+            .station8.Text = rline(8)
             .fromz4.Text = sline(4)
             .fromc4.Text = sline(4)
-            .station9.Text = rline(8)
+            .station9.Text = rline(9)
             .tnumber.Text = segctkt
             ' "CNY 1280.00" splits into "CNY" and "1280.00".
             .faretype.Text = Strings.Left(temp, 3)
             .fare.Text = Trim(Strings.Right(temp, temp.Length - 3))
             .ataxtype.Text = Strings.Right(ctemp, 2)
-            .atax.Text = Strings.Left(ctemp, ctemp.Length - 2)
+            .atax.Text = Strings.Left(ctemp, Math.Max(Len(ctemp) - 2, 0))
             .ftaxtype.Text = Strings.Right(stemp, 2)
-            .ftax.Text = Strings.Left(stemp, stemp.Length - 2)
+            .ftax.Text = Strings.Left(stemp, Math.Max(Len(stemp) - 2, 0))
             .otaxfare.Text = Strings.Right(otemp, 2)
-            .otax.Text = Strings.Left(otemp, otemp.Length - 2)
+            .otax.Text = Strings.Left(otemp, Math.Max(Len(otemp) - 2, 0))
             .ftotaltype.Text = Strings.Left(jtotal, 3)
             .ftotal.Text = Trim(Strings.Right(jtotal, jtotal.Length - 3))
 

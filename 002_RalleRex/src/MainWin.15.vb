@@ -47,7 +47,9 @@ Partial Public Class MainWin
                         End If
                     Case "-"
                         If sign = 0 Then
-                            If i > 1 AndAlso Mid(expression, i - 1, 1) = "^" Then
+                            ' A minus right after *, / or ^ signs the operand that follows: "2*-3"
+                            ' reaches the * scan and gives 2*(0-3) = -6.
+                            If i > 1 AndAlso InStr("^*/", Mid(expression, i - 1, 1)) > 0 Then
                             Else
                                 Compute = Compute(Mid(expression, 1, i - 1)) - Compute(Mid(expression, i + 1, expression.Length - i))
                                 Exit Function
@@ -202,6 +204,8 @@ chk:        For Each o As String In spop
                                 End If
                         End Select
                     Next
+                    ' Without a closed bracket the name is dropped, so "2+sqrt" is "2+".
+                    SearchSpecialOp = Mid(sourceString, 1, index - 1) & Mid(sourceString, index + op.Length)
                 Case "e", "pi"
                     Dim index = InStr(sourceString, op)
                     Dim v As String
@@ -401,6 +405,8 @@ chk:        For Each o As String In spop
 
     Private Sub ListBox1_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles ListBox1.DrawItem
 
+        ' An empty list with the focus is drawn with index -1: there is no row to draw.
+        If e.Index < 0 Then Exit Sub
         ' A selected row gets a blue fill, with text in the list's background colour so it
         ' contrasts.
         If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
@@ -412,7 +418,7 @@ chk:        For Each o As String In spop
             Dim test As New Rectangle(e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, e.Bounds.Height)
             e.Graphics.FillRectangle(New SolidBrush(e.BackColor), test)
             ' Items beginning with the character 猜 are drawn in red.
-            If ListBox1.Items.Item(e.Index).ToString.Substring(0, 1) = "猜" Then
+            If Strings.Left(ListBox1.Items.Item(e.Index).ToString, 1) = "猜" Then
                 e.Graphics.DrawString(sender.Items(e.Index).ToString(), e.Font, New SolidBrush(Color.Red), e.Bounds)
             Else
                 e.Graphics.DrawString(sender.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), e.Bounds)

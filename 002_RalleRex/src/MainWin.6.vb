@@ -24,7 +24,7 @@ Partial Public Class MainWin
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' Disabling the button stops a second query from starting while this one runs. Each path
-        ' that finishes normally turns it back on.
+        ' turns it back on, also the one that ends in an error.
         Button1.Enabled = False
 
         Dim tp As Receiptdata
@@ -100,7 +100,8 @@ Partial Public Class MainWin
             Button1.Enabled = True
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Button1.Enabled = True
         End Try
     End Sub
 

@@ -307,6 +307,7 @@ Partial Public Class Receiptdata
             ThreadPool.QueueUserWorkItem(AddressOf showinlistview, mytktnolist)
             Exit Sub
         Catch ex As Exception
+            showmsgboxInMain(ex.Message)
             Exit Sub
         End Try
 

@@ -18,6 +18,20 @@ Public Class ReceiptTests
         "TAX:            CNY110.00YQ|",
         "TOTAL:          CNY 2960.00|TKTN: 999-1234567890"}, vbCr)
 
+    ''' <summary>A return trip with terminals on both segments and a single tax.</summary>
+    Private Shared ReadOnly Detr2 As String = Join({
+        "PASSENGER: WANG/WU",
+        "EXCH:                               CONJ TKT: ",
+        "O FM:1PEK CA    1301  F 20MAR 0930 OK F          20MAR /20MAR  40K OPEN FOR USE",
+        "     T3-- RL:JQ8T7P  /      1E",
+        "O TO:2CAN CA    1302  F 25MAR 1030 OK F          25MAR /25MAR  40K OPEN FOR USE",
+        "     T2T3 RL:JQ8T7P  /      1E",
+        "  TO: PEK",
+        "FC: PEK CA CAN 2800.00CA PEK 2800.00CNY5600.00END",
+        "FARE:           CNY 5600.00|FOP:CASH",
+        "TAX:            CNY 50.00CN|OI:",
+        "TOTAL:          CNY 5650.00|TKTN: 999-1234567890"}, vbCr)
+
     <Fact>
     Public Sub ConjunctionRangeListsEachTicket()
         Assert.Equal({"999-1234567890", "999-1234567891", "999-1234567892"}, GetConTkt("999-1234567890-92").ToArray())
@@ -30,6 +44,14 @@ Public Class ReceiptTests
         Using mw As New MainWin()
             mw.cal1.Text = "(1200+50)*2-100/4"
             Assert.Equal("2475", mw.cal2.Text)
+            ' A minus after * or /, typed or a function's result, signs the operand that follows.
+            mw.cal1.Text = "2*-3"
+            Assert.Equal("-6", mw.cal2.Text)
+            mw.cal1.Text = "3*lg(0.01)"
+            Assert.Equal("-6", mw.cal2.Text)
+            ' A function name whose bracket is not typed yet adds nothing.
+            mw.cal1.Text = "2+sqrt"
+            Assert.Equal("2", mw.cal2.Text)
         End Using
     End Sub
 
@@ -44,6 +66,19 @@ Public Class ReceiptTests
             Assert.Equal("999-1234567890", mw.tnumber.Text)
             mw.fare.Text = "3000"
             Assert.Equal("3160.00", mw.ftotal.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DetrOfTwoSegmentsAndOneTaxAfterAThreeTaxTicket()
+        Using mw As New MainWin()
+            mw.inidetr(Replace(Detr, "YQ|", "YQ|" & vbCr & "TAX:            CNY 20.00XT|"))
+            Assert.Equal("20.00", mw.otax.Text)
+            mw.inidetr(Detr2)
+            ' Each segment's two terminals are the two stations of its row.
+            Assert.Equal({"T3", "", "T2", "T3"}, {mw.station0.Text, mw.station1.Text, mw.station2.Text, mw.station3.Text})
+            ' One tax: the other two boxes are empty, neither the fare nor the last ticket's tax.
+            Assert.Equal({"CN", "50.00", "", "", "", ""}, {mw.ataxtype.Text, mw.atax.Text, mw.ftaxtype.Text, mw.ftax.Text, mw.otaxfare.Text, mw.otax.Text})
         End Using
     End Sub
 
@@ -148,6 +183,18 @@ Public Class ReceiptHostTests
         Call New Receiptdata().querydata("R", "打印国际报销凭证", nowno, "999-1234567890", mw, "3000")
         Pump(Function() mw.ListView1.Items.Count > 1)
         Assert.Contains("FARE CNY 3000.00", mw.ListView1.Items(1).SubItems(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub QueryThatFailsSaysSoAndFreesTheButton()
+        mw.startsocket = sock
+        ' A range typed as two whole numbers cannot be expanded.
+        mw.TextBox1.Text = "999-1234567890-999-1234567891"
+        Using boxes As New MsgBoxAnswers
+            SmsTests.Click(mw.Button1)
+            Assert.Single(boxes.Texts)
+        End Using
+        Assert.True(mw.Button1.Enabled)
     End Sub
 
     <Fact>
