@@ -145,7 +145,7 @@ Partial Public Class MainWin
         nowp = RichtextboxEx1.GetPositionFromCharIndex(RichtextboxEx1.SelectionStart)
         If Module1.keyboardstate Then
             caretPos = RichtextboxEx1.SelectionStart
-            trgPos = InStrRev(RichtextboxEx1.Text, Module1.TrgCode, caretPos)
+            trgPos = If(caretPos > 0, InStrRev(RichtextboxEx1.Text, Module1.TrgCode, caretPos), 0)
             ' Positions mix bases here. InStrRev gives the 1-based position of the trigger, which
             ' equals the 0-based index of the character after it, and caretPos is 0-based. With
             ' the trigger at position 5 and the caret at 10, Mid(text, 6, 5) takes the five
@@ -168,7 +168,7 @@ Partial Public Class MainWin
                 needscrollscreen = True
                 nowp = RichtextboxEx1.GetPositionFromCharIndex(RichtextboxEx1.TextLength)
             End If
-            startsocket.sendcmd(cmd, 0)
+            If startsocket IsNot Nothing Then startsocket.sendcmd(cmd, 0)
         End If
     End Sub
 
@@ -441,10 +441,6 @@ Partial Public Class MainWin
         Dim callback As AppendtxtCallBack
         Dim seatCode As String
         Dim idx As Integer
-        If Module1._fontsize = "" Then
-            c.Font = New Font(Module1.nowfont, 14.0F)
-        End If
-        c.LanguageOption = RichTextBoxLanguageOptions.UIFonts
         Try
             avCount = 0
             ' Any host output resets browsing, so the next Left starts again from the newest
@@ -453,7 +449,12 @@ Partial Public Class MainWin
             If Me.InvokeRequired Then
                 callback = New AppendtxtCallBack(AddressOf Appendtxt)
                 Me.Invoke(callback, New Object() {txt, c})
+                Exit Sub
             Else
+                If Module1._fontsize = "" Then
+                    c.Font = New Font(Module1.nowfont, 14.0F)
+                End If
+                c.LanguageOption = RichTextBoxLanguageOptions.UIFonts
                 If c.TextLength > 500000 Or c.Height > 30000 Then
                     Debug.WriteLine("need cut")
                     CheckConHeight(c)
@@ -492,10 +493,10 @@ Partial Public Class MainWin
                         ' checks of nowcmd see the shortened form.
                         Module1.nowcmd = Replace(Replace(Module1.nowcmd, ":", ""), " ", "")
                         seatCode = "01"
-                        If Module1.nowcmd = "xsfsq" Then
+                        If InStr(Module1.nowcmd, "xsfsq", CompareMethod.Text) = 1 Then
                             For idx = 6 To Module1.nowcmd.Length
                                 If Not IsNumeric(Mid(Module1.nowcmd, idx, 1)) Then Exit For
-                                seatCode += seatCode
+                                seatCode = Mid(Module1.nowcmd, 6, idx - 5).PadLeft(2, "0"c)
                             Next
                             Update_Lastinfo(c, "[XS:FSG" & seatCode & "//16],XS:FSG" & seatCode & "//16;[DFSQ:A],DFSQ:A")
                             Module1.ReplaceTrg(c, txt)

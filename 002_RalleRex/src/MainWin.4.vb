@@ -108,8 +108,9 @@ Partial Public Class MainWin
                             tagf = InStr(fbcont(i), vbCrLf & "    ")
                             If tagf = 0 Then tagf = InStr(fbcont(i), vbCrLf & "   *")
                             If Mid(fbcont(i), tagf + 6, 1) = " " Then
-                                tagf = InStr(tagf + 1, fbcont(i), vbCrLf & "    ")
-                                If tagf = 0 Then tagf = InStr(tagf + 1, fbcont(i), vbCrLf & "   *")
+                                Dim blankf As Integer = tagf
+                                tagf = InStr(blankf + 1, fbcont(i), vbCrLf & "    ")
+                                If tagf = 0 Then tagf = InStr(blankf + 1, fbcont(i), vbCrLf & "   *")
                             End If
                             If tagf > 0 Then
                                 akt_ids = Trim(Mid(fbcont(i), tagf + 6, 6))
@@ -417,6 +418,7 @@ go_next_pag:
                 rc.SelectedRtf = rcstr
                 ' Returns the text length of the scratch box, not of rc.
                 update_av_info = rcf.TextLength
+                rcf.Dispose()
             Else
                 rcf.Font = New Font(nowfont, Val(_fontsize))
                 rcf.ForeColor = Color.FromArgb(Val(_fontcolor))
@@ -428,6 +430,7 @@ go_next_pag:
                 ' Unlike the formatted path, this inserts at rc's current selection.
                 rc.SelectedRtf = rcream
                 update_av_info = rcf.TextLength
+                rcf.Dispose()
             End If
         Catch ex As Exception
             Dim rcs As New RichtextboxEx
@@ -440,6 +443,7 @@ go_next_pag:
             ' This replacement runs over the whole of rc's RTF, not only the inserted reply.
             rc.Rtf = rc.Rtf.Replace("\par" & vbCrLf & "}", vbCrLf & "}")
             update_av_info = rcs.TextLength
+            rcs.Dispose()
         End Try
     End Function
 

@@ -243,7 +243,7 @@ Partial Public Class MainWin
                         End If
 
                         If i = 80 Then
-                            txt = txt.Insert(n + 1, vbCr)
+                            txt = txt.Insert(n, vbCr)
                             i = 0
                         End If
 
@@ -343,12 +343,13 @@ Partial Public Class MainWin
     End Sub
 
     Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
-        If startsocket._etermconn Then
+        If startsocket IsNot Nothing AndAlso startsocket._etermconn Then
             Dim str1 As String
             Dim selstr As Integer = RichtextboxEx1.SelectionStart
             ' Sends from just after the start of the last TrgCode at or before the caret, up to
-            ' the caret. With no prompt found, it sends from the start of the text.
-            Dim selend As Integer = InStrRev(RichtextboxEx1.Text, TrgCode, selstr, CompareMethod.Binary)
+            ' the caret. With no prompt found, or the caret at the start, it sends from the start
+            ' of the text.
+            Dim selend As Integer = If(selstr > 0, InStrRev(RichtextboxEx1.Text, TrgCode, selstr, CompareMethod.Binary), 0)
             str1 = Mid(RichtextboxEx1.Text, selend + 1, selstr - selend)
             startsocket.sendcmd(str1, 0)
         End If
@@ -510,13 +511,13 @@ Partial Public Class MainWin
                     winfo.DoYunJia(TabControl1.TabPages(0).Text, Me, wba._wb)
                 Else
                     ' exepath is concatenated directly, so it must end with a path separator.
-                    wba._wb.Navigate(exepath & "error.html")
+                    wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
                 End If
             Else
-                wba._wb.Navigate(exepath & "error.html")
+                wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
             End If
         Catch ex As Exception
-            wba._wb.Navigate(exepath & "error.html")
+            wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
         End Try
     End Sub
 
@@ -526,10 +527,10 @@ Partial Public Class MainWin
                 Dim winfo = New WebInfo
                 winfo.DoLCC(TabControl1.TabPages(0).Text, Me, wba._wb)
             Else
-                wba._wb.Navigate(exepath & "error.html")
+                wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
             End If
         Else
-            wba._wb.Navigate(exepath & "error.html")
+            wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
         End If
 
     End Sub
@@ -538,12 +539,12 @@ Partial Public Class MainWin
 
         If Not startsocket Is Nothing Then
             If startsocket._etermconn Then
-                wba._wb.Navigate(opengpurl)
+                wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, opengpurl)
             Else
-                wba._wb.Navigate(exepath & "error.html")
+                wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
             End If
         Else
-            wba._wb.Navigate(exepath & "error.html")
+            wba._wb.BeginInvoke(New showwebwinCallBack(AddressOf showwebwin), wba._wb, exepath & "error.html")
         End If
 
     End Sub

@@ -101,6 +101,8 @@ Partial Public Class MainWin
                 req.KeepAlive = False
                 Dim sr As New StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8)
                 html = sr.ReadToEnd()
+                sr.Close()
+                res.Close()
             Else
                 html = ""
             End If
@@ -448,7 +450,7 @@ Partial Public Class MainWin
     End Sub
 
     Private Sub RichtextboxEx1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles RichtextboxEx1.DoubleClick
-        If startsocket._etermconn Then
+        If startsocket IsNot Nothing AndAlso startsocket._etermconn Then
             Dim pos As Integer
             Dim lastpos As Integer
             Dim linestring As String

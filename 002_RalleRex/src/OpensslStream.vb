@@ -101,7 +101,7 @@ Public Class opensslStream
         End If
     End Function
     Public Sub Write(ByVal data() As Byte, ByVal startindex As Int32, ByVal datalenth As Int32)
-        SSL_write(ssl_socket, data, data.Length)
+        SSL_write(ssl_socket, data.Skip(startindex).Take(datalenth).ToArray(), datalenth)
     End Sub
     Public Sub BeginRead(ByVal data() As Byte, ByVal start As Int32, ByVal datalength As Int32, ByVal callbacksub As AsyncCallback, ByVal state As Object)
         _data = data
