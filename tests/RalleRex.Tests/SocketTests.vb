@@ -83,6 +83,60 @@ Public Class SocketTests
     End Sub
 
     <Fact>
+    Public Sub TlsWriteSendsOnlyThePartOfTheBufferAsked()
+        Dim client As New System.Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
+        client.ReceiveTimeout = 10000
+        client.Connect("127.0.0.1", _tlsport)
+        Try
+            Dim ssl As New opensslStream(client)
+            Assert.Equal(1, ssl.Authenticate("SSL"))
+            ' A sign-in frame after four other bytes of the buffer.
+            Dim data As Byte() = Text.Encoding.Default.GetBytes("agent01" & vbCr & "PASS01" & vbCr & "0")
+            Dim buf(15 + data.Length) As Byte
+            buf(4) = 1 : buf(7) = 12 + data.Length : buf(11) = 1 : buf(14) = AscW("l"c) : buf(buf.Length - 1) = 3
+            data.CopyTo(buf, 15)
+            ssl.Write(buf, 4, buf.Length - 4)
+            Dim reply As Byte() = sslread.readdata(ssl)
+            Assert.True(reply.Length > 10)
+            Assert.Equal(AscW("o"c), CInt(reply(10)))
+        Finally
+            client.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SendingBeforeTheConnectDoesNothing()
+        Dim h As IntPtr = _mw.Handle
+        _mw.RichtextboxEx1.Text = TrgCode & "AV PEKSHA"
+        _mw.RichtextboxEx1.Select(_mw.RichtextboxEx1.TextLength, 0)
+        ' A double-click on the screen, 提交 and the send key.
+        GetType(MainWin).GetMethod("RichtextboxEx1_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(_mw, {_mw.RichtextboxEx1, EventArgs.Empty})
+        _mw.ToolStripButton3.PerformClick()
+        _mw.transmit()
+    End Sub
+
+    <Fact>
+    Public Sub SendingWithTheCaretAtTheStartSendsTheEmptyTextBeforeIt()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        _mw.startsocket = s
+        _mw.RichtextboxEx1.Select(0, 0)
+        _mw.ToolStripButton3.PerformClick()
+        _mw.RichtextboxEx1.Select(0, 0)
+        _mw.transmit()
+        Assert.True(Until(Function() Split(_mw.RichtextboxEx1.Text, "FORMAT").Length = 3))
+    End Sub
+
+    <Fact>
+    Public Sub AFareItemCommandLinksItsOwnItem()
+        Dim s As Socket = Connect("PASS01")
+        Assert.True(Until(Function() s._etermconn))
+        s.sendcmd("XS FSQ 2", 0)
+        Assert.True(Until(Function() _mw.RichtextboxEx1.Text.Contains("FORMAT")))
+        Assert.Contains("[XS:FSG02//16]", _mw.RichtextboxEx1.Text)
+    End Sub
+
+    <Fact>
     Public Sub CloseSignsOffAndTurnsTheButtonsBack()
         Dim s As Socket = Connect("PASS01")
         Assert.True(Until(Function() s._etermconn))
