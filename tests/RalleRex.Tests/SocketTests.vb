@@ -1,9 +1,12 @@
 Imports RalleRex
 
 ''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>
+<Collection("App folder")>
 Public Class SocketTests
     Implements IDisposable
 
+    ' Closing saves the screen beside the exe, so the exe's folder must not be another test's.
+    Private ReadOnly dir As String = AppFolder.Make()
     Private ReadOnly _port As Integer = FreePort()
     Private ReadOnly _tlsport As Integer = FreePort()
     Private ReadOnly _host As Process = Stubs.Start("EtermHost", _port & " " & _tlsport, _port)
@@ -13,6 +16,7 @@ Public Class SocketTests
         If _socket IsNot Nothing Then _socket.client_close(False)
         _host.Kill()
         _mw.Dispose()
+        Directory.Delete(dir, True)
     End Sub
 
     Private _socket As Socket
