@@ -41,12 +41,13 @@ Public Class Catchcabin
     Private _mobile As String
     Private _thisno As Integer
     Private _thiscmd As String
+    Private avbusy As Integer     ' 1 while executeav runs, so that no tick starts a second run
     Public ccresult As String
 
 
     Public Sub New(ByVal bindconfig As Socket, ByVal cid As String, ByVal taskstarttime As String, ByVal taskendtime As String, ByVal freshinterval As String, ByVal dep As String, ByVal des As String, ByVal flightno As String, ByVal flightdate As String, ByVal flighttime As String, ByVal passengername As String, ByVal cabin As String, ByVal taskcreator As String, ByVal state As String, prepnrno As String, ByVal xecmd As String, ByVal tel As String)
         _bindconfig = bindconfig
-        _freshinterval = freshinterval
+        _freshinterval = Val(freshinterval)
         _taskstarttime = taskstarttime
         _taskendtime = taskendtime
         _dep = Split(dep, ",")
@@ -70,8 +71,9 @@ Public Class Catchcabin
         taskTimer.Interval = 1000
         alltask.Add(cid, Me)
         ' _state is a string compared with a number here, so it must hold a numeric value.
-        If _state = 0 Then
+        If _state = 0 AndAlso Interlocked.Exchange(avbusy, 1) = 0 Then
             executeav()
+            avbusy = 0
         End If
     End Sub
 
@@ -92,6 +94,7 @@ Public Class Catchcabin
             Dim currentpid As DictionaryEntry
             nowpidhashcode = currentpid.Value
             Do
+                ccresult = ""
                 _bindconfig.sendcmd(avcmd(a), Me)
                 ' ccresult is filled when the reply arrives. timesum was reset above, so the wait
                 ' ends after about 11 timer ticks with or without a reply.
@@ -99,7 +102,7 @@ Public Class Catchcabin
                     Thread.Sleep(50)
                 End While
                 ' A busy reply is resent after one second. The loop continues until some other
-                ' reply comes back.
+                ' reply, or none within the wait, comes back.
                 If InStr(ccresult, "服务器忙") > 0 Or InStr(ccresult, "配置正忙") > 0 Or InStr(ccresult, "配置正在被") > 0 Then
                     Thread.Sleep(1000)
                 Else
@@ -136,7 +139,7 @@ Public Class Catchcabin
                     ' For a multi-segment task, the line only counts if the next line holds the
                     ' next segment's flight number.
                     If porder > 0 And UBound(_flightno) > 0 Then
-                        tempnextpos = InStr(nextposs(i + 1), _flightno(_thisno + 1), CompareMethod.Text)
+                        tempnextpos = If(i < UBound(nextposs), InStr(nextposs(i + 1), _flightno(_thisno + 1), CompareMethod.Text), 0)
                         If tempnextpos > 0 Then
                             wrflight = nextposs(i)
                             Exit For
@@ -294,13 +297,15 @@ Public Class Catchcabin
             ccresult = ""
             ' When a record already exists, it is retrieved first. Only the optional _xecmd and
             ' the sd line are sent to it, without names, contacts or time limit. Both replies come
-            ' back here, the record's display cleared before the sd reply is awaited.
+            ' back here, the record's display cleared and the wait counted anew before the sd reply
+            ' is awaited.
             If Not _prePnrno = "" Then
                 _bindconfig.sendcmd("rt" + _prePnrno, Me)
                 While ccresult = "" And timesum <= 10
                     Thread.Sleep(50)
                 End While
                 ccresult = ""
+                timesum = 0
                 If Not _xecmd = "" Then
                     fdcmd = _xecmd + vbCr + fdcmd + "@i"
                 Else
@@ -395,10 +400,11 @@ Public Class Catchcabin
     Private Sub taskTimer_tick(sender As Object, e As EventArgs) Handles taskTimer.Elapsed
         timesum += 1
         ' The next query runs once more than _freshinterval seconds have passed since executeav
-        ' last reset timesum, and only while the state is 0.
-        If timesum > _freshinterval And _state = 0 Then
+        ' last reset timesum, and only while the state is 0 and no run is under way.
+        If timesum > _freshinterval And _state = 0 AndAlso Interlocked.Exchange(avbusy, 1) = 0 Then
             Debug.WriteLine(Me.GetHashCode)
             executeav()
+            avbusy = 0
         End If
     End Sub
 

@@ -18,8 +18,7 @@ Public Class Cctool
         ' The start picker keeps its default of now, so the window defaults to one hour.
         taskendtime.Value = Now.AddHours(1)
         ' Example text is shown in gray. The GotFocus handlers clear it only while it is gray, so
-        ' real input survives refocus. Button9 checks only for non-empty text, so untouched gray
-        ' text counts as filled in.
+        ' real input survives refocus. Button9 takes untouched example text as not filled in.
         flightdate.Text = "例如:02FEB"
         flightdate.ForeColor = Color.LightGray
         flighttime.Text = "例如:1900"
@@ -88,8 +87,8 @@ Public Class Cctool
     End Sub
 
     Private Sub Button9_Click(sender As System.Object, e As System.EventArgs) Handles Button9.Click '添加
-        If dep.Text <> "" And des.Text <> "" And flightno.Text <> "" And flightdate.Text <> "" And flighttime.Text <> "" And cabin.Text <> "" Then
-            ListBox1.Items.Add(dep.Text & "-" & des.Text & "-" & flightno.Text & "-" & flightdate.Text & "-" & flighttime.Text & "-" & cabin.Text)
+        If dep.Text <> "" And des.Text <> "" And flightno.Text <> "" And flightdate.Text <> "" And flighttime.Text <> "" And cabin.Text <> "" And flightdate.Text <> "例如:02FEB" And flighttime.Text <> "例如:1900" Then
+            ListBox1.Items.Add(dep.Text & "-" & des.Text & "-" & flightno.Text & "-" & flightdate.Text & "-" & Replace(flighttime.Text, ":", "") & "-" & cabin.Text)
         Else
             MsgBox("数据不全!")
         End If
@@ -115,7 +114,7 @@ Public Class Cctool
         '保存数据
         Try
             Dim cid, sta() As String
-            cid = "task" & Format(Now, "yyyyMMddhhmmss")
+            cid = "task" & Format(Now, "yyyyMMddHHmmssfff")
             flighttime.Text = Replace(flighttime.Text, ":", "")
             Dim i As Integer
             For i = 0 To UBound(_eterm_catchcabin)
@@ -176,7 +175,12 @@ Public Class Cctool
                 End If
             Next
             showalltask()
-            MsgBox("添加任务成功!")
+            ' i passes the last row only when no row was empty, and then nothing was stored.
+            If i > UBound(_eterm_catchcabin) Then
+                MsgBox("任务已满,添加任务失败!")
+            Else
+                MsgBox("添加任务成功!")
+            End If
         Catch ex As Exception
             Debug.WriteLine(ex.Message & vbCrLf & ex.StackTrace.ToString)
         End Try
@@ -386,7 +390,7 @@ Public Class Cctool
         If i1 = 0 Then
             i1 = InStr(pnrcont, "0.")
         End If
-        Dim i2 As Integer = InStr(i1, pnrcont, Trim(prePnrno.Text), CompareMethod.Text)
+        Dim i2 As Integer = If(i1 > 0, InStr(i1, pnrcont, Trim(prePnrno.Text), CompareMethod.Text), 0)
         If i2 = 0 Then
             MsgBox("pnr error!")
             Exit Sub

@@ -73,18 +73,50 @@ Public Class CatchTests
     End Sub
 
     <Fact>
+    Public Sub TasksAddedInOneSecondGetIdsOfTheirOwn()
+        Using cc As New Cctool()
+            cc.Show()
+            cc.dep.Text = "PEK" : cc.des.Text = "CTU" : cc.flightno.Text = "CA4113" : cc.cabin.Text = "Y"
+            cc.flightdate.Text = "16JUN" : cc.flighttime.Text = "2100"
+            cc.Button9.PerformClick()
+            cc.passenger.Text = "WANG/WU"
+            cc.whichconfig.Text = "NOCONN"      ' no such connection: the tasks are not started
+            Dim second As Integer = Now.Second
+            While Now.Second = second
+                Threading.Thread.Sleep(10)
+            End While
+            SmsTests.MessageOf(AddressOf cc.Button8.PerformClick)
+            SmsTests.MessageOf(AddressOf cc.Button8.PerformClick)
+            Dim ids As List(Of String) = cc.ListBox2.Items.Cast(Of String).Select(Function(x) Split(x, "-")(0)).ToList()
+            Assert.Equal(ids.Count, ids.Distinct().Count())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnalysedReplyWithoutPassengersIsNoRecord()
+        Using cc As New Cctool()
+            cc.Show()
+            cc.prePnrno.Text = "HX1234"
+            ' A record display without its names line: the segment alone.
+            Assert.Equal("pnr error!", SmsTests.MessageOf(Sub() cc.updatedata(" 2.  CA1501 Y   TU16JUN  PEKSHA HK1   0800 1010          E T3T2")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NewTaskBooksAPnr()
         Dim task As New Catchcabin(conn, "catchtest1", "", "", "1", "PEK", "SHA", "CA1501", "16JUN", "0800", "WANG/WU", "Y", "", "0", "", "", "")
         Assert.Equal("8", Outcome("catchtest1"))
         Assert.Matches("^[A-Z0-9]{6}$", tasks.ReadValue("catchtest1", "PREPNRNO"))
     End Sub
 
-    <Fact>
-    Public Sub TaskOnAFullFlightStopsAtItsEndTime()
+    <Theory>
+    <InlineData("1")>
+    <InlineData("")>
+    Public Sub TaskOnAFullFlightStopsAtItsEndTime(ByVal interval As String)
         Dim ends As String = Now.AddSeconds(3).ToString("yyyy-MM-dd HH:mm:ss")
-        Dim task As New Catchcabin(conn, "catchtest2", "", ends, "1", "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
-        Assert.Equal("", tasks.ReadValue("catchtest2", "STATE"))
-        Assert.Equal("4", Outcome("catchtest2"))
+        Dim task As New Catchcabin(conn, "catchtest2" & interval, "", ends, interval, "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
+        Assert.Equal("", tasks.ReadValue("catchtest2" & interval, "STATE"))
+        Assert.Equal("4", Outcome("catchtest2" & interval))
         Assert.True(Now >= CDate(ends))
         task.Dispose()
     End Sub
@@ -99,4 +131,89 @@ Public Class CatchTests
         Assert.Empty(Catchcabin.alltask)
         Assert.False(conn._etermconn)
     End Sub
+
+    ''' <summary>An answer of SlowHost: the reply's text after ms.</summary>
+    Private Shared Function Reply(ByVal ms As Integer, ByVal text As String) As KeyValuePair(Of Integer, String)
+        Return New KeyValuePair(Of Integer, String)(ms, text)
+    End Function
+
+    <Fact>
+    Public Sub NoSecondQueryStartsWhileTheFirstAwaitsItsReply()
+        Dim host As New SlowHost(mw, Function(cmd) Reply(3000, " 16JUN(TUE) PEKCTU" & vbCr & "1-  CA4113  DS# FQ YQ BQ MS HS KL                PEKCTU 2100   2355   321 0^  E"))
+        Dim task As New Catchcabin(host.Conn, "catchtest5", "", Now.AddHours(1).ToString("yyyy-MM-dd HH:mm:ss"), "1", "PEK", "CTU", "CA4113", "16JUN", "2100", "WANG/WU", "Y", "", "0", "", "", "")
+        task.Dispose()
+        Assert.Equal({"av h PEKCTU/16JUN*CA"}, host.Commands)
+        host.Conn.client_close(False)
+    End Sub
+
+    <Fact>
+    Public Sub BookingOnAnExistingPnrGetsItsFullWaitAfterASlowRetrieval()
+        Dim host As New SlowHost(mw, Function(cmd) If(cmd.StartsWith("av"), Reply(0, " 16JUN(TUE) PEKSHA" & vbCr & "1-  CA1501  DS# FA YA BA MA HA KA               PEKSHA 0800   1010   33A 0^  E"),
+                                                   If(cmd.StartsWith("rt"), Reply(8000, " 1.WANG/WU HX1234"), Reply(4000, "HX1234 -EOT SUCCESSFUL"))))
+        Dim task As New Catchcabin(host.Conn, "catchtest6", "", Now.AddHours(1).ToString("yyyy-MM-dd HH:mm:ss"), "60", "PEK", "SHA", "CA1501", "16JUN", "0800", "WANG/WU", "Y", "", "0", "HX1234", "", "13900000006")
+        Assert.Equal("8", Outcome("catchtest6"))
+        task.Dispose()
+        host.Conn.client_close(False)
+    End Sub
+
+    ''' <summary>
+    ''' A host of the test's own, for replies that take their time: it signs in whoever comes, keeps
+    ''' the commands it gets and answers each with what reply gives, after the ms that it gives.
+    ''' </summary>
+    Private Class SlowHost
+        Public ReadOnly Commands As New List(Of String)
+        Public ReadOnly Conn As RalleRex.Socket
+        Private ReadOnly stream As Net.Sockets.NetworkStream
+
+        Public Sub New(ByVal mw As MainWin, ByVal reply As Func(Of String, KeyValuePair(Of Integer, String)))
+            Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            listener.Start()
+            Conn = New RalleRex.Socket("SLOW", "127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port, "1", "AGENT01", "PASS01", "", "", "0", mw, 0)
+            stream = listener.AcceptTcpClient().GetStream()
+            listener.Stop()
+            Dim r As New BinaryReader(stream)
+            Read(r)
+            Send("o"c, "SIGNED IN")
+            Dim serve As New Threading.Thread(
+                Sub()
+                    Try
+                        Do
+                            Dim cmd As String = Read(r)
+                            Commands.Add(cmd)
+                            Dim answer As KeyValuePair(Of Integer, String) = reply(cmd)
+                            Threading.ThreadPool.QueueUserWorkItem(
+                                Sub()
+                                    Threading.Thread.Sleep(answer.Key)
+                                    Try
+                                        Send("r"c, answer.Value & vbCr & ChrW(16))
+                                    Catch ex As Exception     ' the test has closed the connection
+                                    End Try
+                                End Sub)
+                        Loop
+                    Catch ex As Exception                    ' the connection has closed
+                    End Try
+                End Sub) With {.IsBackground = True}
+            serve.Start()
+            While Not Conn._etermconn
+                Threading.Thread.Sleep(50)
+            End While
+        End Sub
+
+        Private Shared Function Read(ByVal r As BinaryReader) As String
+            Dim f As Byte() = r.ReadBytes(4)
+            f = f.Concat(r.ReadBytes(f(2) * 256 + f(3) - 4)).ToArray()
+            Return Text.Encoding.Default.GetString(f, 11, f.Length - 12)
+        End Function
+
+        Private Sub Send(ByVal type As Char, ByVal data As String)
+            Dim f As New List(Of Byte) From {1, 0, 0, 0, 0, 0, 0, 1, 1, 1, CByte(AscW(type))}
+            f.AddRange(Text.Encoding.Default.GetBytes(data))
+            f.Add(3)
+            f(2) = CByte(f.Count \ 256)
+            f(3) = CByte(f.Count Mod 256)
+            SyncLock stream
+                stream.Write(f.ToArray(), 0, f.Count)
+            End SyncLock
+        End Sub
+    End Class
 End Class
