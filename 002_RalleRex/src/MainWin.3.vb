@@ -29,15 +29,17 @@ Partial Public Class MainWin
                 End If
             End If
             ' Cuts the block back to the last carriage return before the marker, so the line
-            ' holding the marker is left out.
-            iend = InStrRev(result, Chr(13), iend)
+            ' holding the marker is left out. With none after the first name, the block runs up to
+            ' the marker.
+            If InStrRev(result, Chr(13), iend) > i Then iend = InStrRev(result, Chr(13), iend)
             Dim part As String = Mid(result, i, iend - i)
             Dim array() As String
             ' Splitting on "." leaves the leading "1" in array(0). Each later segment is a name
-            ' followed by the next passenger's number, so "1.AA/B 2.CC/D" gives "AA/B 2" first.
+            ' followed by the next passenger's number, so "1.AA/B 2.CC/D" gives "AA/B 2" first;
+            ' the last one, "CC/D", may be a name alone.
             array = Split(part, ".")
             For j As Integer = 1 To array.Length - 1
-                If Split(array(j)).Length = 2 Then
+                If Split(array(j)).Length <= 2 Then
 
                     passengerlist.Add(Split(array(j))(0))
                 ElseIf isrtpnr Then
@@ -73,6 +75,7 @@ Partial Public Class MainWin
         Dim passengerpos As Integer = 0
         Dim idinfo As String = Application.StartupPath & "\idinfo.dat"
         Dim SW As StreamWriter = New StreamWriter(idinfo, True)
+        Try
         For i As Integer = 0 To buff.Length - 1
             ' CompareMethod.Text makes these matches case-insensitive, so upper-casing the input
             ' does not stop "ssr" from matching.
@@ -88,9 +91,9 @@ Partial Public Class MainWin
                     If hksplit > 0 Then
                         '* there is a splitter if fqtv related informatin behind id number
                         idnumber = Mid(buff(i), hkpos + 3, hksplit - hkpos - 3)
-                        ' Skips the one character after the slash and reads the number that
-                        ' follows, so "/P2" gives passenger 2.
-                        passengerpos = Val(Strings.Right(buff(i), buff(i).Length - hksplit - 1))
+                        ' Reads the number after the last "/P", so "/P2" gives passenger 2,
+                        ' also when other data comes between the number and it.
+                        passengerpos = Val(Mid(buff(i), InStrRev(buff(i), "/P") + 2))
 
                     Else
                         '* no splitter for fqtv 
@@ -99,9 +102,10 @@ Partial Public Class MainWin
 
                     End If
 
-                    ' Numbers already in the table are neither added nor written again. Quotes are
-                    ' doubled so a quote in the number cannot break the filter expression.
-                    If iddata.Tables(0).Select("身份证='" & idnumber.Replace("'", "''") & "'").Count = 0 And idnumber <> "" Then
+                    ' Numbers already in the table are neither added nor written again, nor those
+                    ' of a passenger not in passengerlist. Quotes are doubled so a quote in the
+                    ' number cannot break the filter expression.
+                    If iddata.Tables(0).Select("身份证='" & idnumber.Replace("'", "''") & "'").Count = 0 And idnumber <> "" And passengerpos >= 1 And passengerpos <= passengerlist.Count Then
                         Dim itemrow As DataRow = iddata.Tables(0).NewRow
                         itemrow.Item(0) = passengerlist(passengerpos - 1)
                         itemrow.Item(1) = idnumber
@@ -122,8 +126,8 @@ Partial Public Class MainWin
                     End If
 
                     ' The number here runs from "HK1" up to "/H/P" or "/P", so it includes "HK1"
-                    ' itself.
-                    idnumber = Mid(buff(i), hkpos, hksplit - hkpos)
+                    ' itself. A line without either stays unrecorded.
+                    If hkpos > 0 And hksplit > hkpos Then idnumber = Mid(buff(i), hkpos, hksplit - hkpos)
 
                     If iddata.Tables(0).Select("身份证='" & idnumber.Replace("'", "''") & "'").Count = 0 And idnumber <> "" Then
                         ' The name is the last two slash-separated fields of that text, joined
@@ -142,7 +146,9 @@ Partial Public Class MainWin
                 End If
             End If
         Next
-        SW.Close()
+        Finally
+            SW.Close()
+        End Try
         SW = Nothing
 
 

@@ -135,7 +135,7 @@ Partial Public Class MainWin
                         Panel2.Visible = True
 
                     Else
-                        If str = " 获取扣率" Then str = " 暂时无法获得扣率"
+                        If Trim(str) = "" Then str = " 暂时无法获得扣率"
 
                         PictureBox1.Visible = False
                         tiptext.BackColor = Color.FromArgb(255, 255, 216)
@@ -436,7 +436,7 @@ Partial Public Class MainWin
 
                         tmpstrarr = Split(flightstringarr(i), "*")
 
-                        If InStr(singlestrarr(0), "ARNK") = 0 Then
+                        If InStr(tmpstrarr(0), "ARNK") = 0 Then
                             deptmp &= "#" & Trim(Mid(tmpstrarr(0), 4, 2))
                             arrtmp &= "#" & Strings.Left(Trim(tmpstrarr(3)), 3)
                             cctmp &= "#" & Strings.Right(Trim(tmpstrarr(3)), 3)

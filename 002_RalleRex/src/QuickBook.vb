@@ -74,8 +74,8 @@ Public Class QuickBook
                         ' two-digit year.
                         tktlimit2 = Mid(tktlimit2, 9, 2) + changemon(Mid(tktlimit2, 6, 2)) + Mid(tktlimit2, 3, 2)
                     End If
-                    If tktlimit.Length = 3 Then
-                        tktlimit = "0" + tktlimit
+                    If tktlimit.Length < 4 Then
+                        tktlimit = tktlimit.PadLeft(4, "0")
                     End If
 
                     tktlimittxt.Text = tktlimit + "/" + tktlimit2

@@ -82,6 +82,13 @@ Public Class TipTests
         Assert.Equal(tabs + 1, _mw.TabControl1.TabCount)
         Assert.Equal("航空公司官网", _mw.TabControl1.SelectedTab.Text)
     End Sub
+
+    <Fact>
+    Public Sub ItineraryWithASurfaceSegmentShowsTheRateOfItsFlight()
+        ClickLink("#ss:CA1501*Y*20DEC*PEKSHA*0800*0;ss:ARNK#")
+        Assert.True(Until(Function() _mw.tiptext.Text.Contains("同行扣率")))
+        Assert.Contains(" 3.00+1.50", _mw.tiptext.Text)
+    End Sub
 End Class
 
 ''' <summary>QuickBook (the tip's 预订) books its segments and passengers on the stand-in host.</summary>
@@ -125,5 +132,35 @@ Public Class QuickBookTests
         Dim rt As String = _mw.RichtextboxEx1.Text.Substring(_mw.RichtextboxEx1.Text.LastIndexOf("1.ZHANG/SAN 2.LI/SI " & code))
         ' Every passenger's ID goes out.
         Assert.Matches("CA1501 Y .*20DEC  PEKSHA HK2.*SSR FOID CA HK/NI110101199001011234/P1.*SSR FOID CA HK/NI110101199202022345/P2.*OSI YY CTCT 13800138000", rt.Replace(vbLf, " "))
+    End Sub
+End Class
+
+''' <summary>The IDs sent for a booking's passengers (idinfo.dat beside the exe) come back as suggestions for SSR.</summary>
+<Collection("App folder")>
+Public Class PassengerIdTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = AppFolder.Make()
+    Private ReadOnly _mw As New MainWin
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _mw.Dispose()
+        Directory.Delete(dir, True)
+    End Sub
+
+    <Fact>
+    Public Sub TheIdsSentForABookingsPassengersComeBackAsSsrSuggestions()
+        iddata = New Data.DataSet
+        GetIdInfo()
+        ' A host that ends the names line without a blank.
+        Module1.nowcmd = "nm1ZHANG/SAN1LI/SI"
+        _mw.Appendtxt(vbLf & " 1.ZHANG/SAN 2.LI/SI" & vbCrLf & " 3.  CA1501 Y   FR20DEC  PEKSHA DK2   0800 1010", _mw.RichtextboxEx1)
+        ' A DOCS line without its passenger; a FOID with a frequent flyer number before its passenger.
+        Module1.nowcmd = "ssr docs ca hk1 p/cn/g1234567/cn/17feb80/m/20dec28/zhang/san" & vbCr & "ssr foid ca hk/ni110101199001011234/p1" & vbCr & "ssr foid ca hk/ni110101199202022345/ca778899/p2" & vbCr & "ssr docs ca hk1 p/cn/g7654321/cn/02feb92/f/20dec28/li/si/h/p2"
+        _mw.Appendtxt(vbLf & " 1.ZHANG/SAN 2.LI/SI" & vbCrLf & " 3.  CA1501 Y   FR20DEC  PEKSHA DK2   0800 1010" & vbCrLf & " 4.SSR FOID CA HK1 NI110101199001011234/P1", _mw.RichtextboxEx1)
+        GetType(MainWin).GetMethod("GetListItem", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_mw, {"SSR"})
+        Assert.Equal({"例:SSR FOID CA HK/NI123456789123456789/P1", "例:SSR DOCS CZ HK1 P/CN/123456789/CN/17FEB80/M/20DEC22/TEST/TT/H/P1",
+                      "猜:SSR FOID CA HK/NI110101199001011234/P1", "猜:SSR FOID CA HK/NI110101199202022345/P2", "猜:SSR DOCS CA HK1 P/CN/G7654321/CN/02FEB92/F/20DEC28/LI/SI/P2"}, _mw.ListBox1.Items.Cast(Of String)())
+        Assert.Equal(3, File.ReadAllLines(Path.Combine(dir, "idinfo.dat")).Length)
     End Sub
 End Class
