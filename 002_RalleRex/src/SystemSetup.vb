@@ -121,9 +121,11 @@ Public Class SystemSetup
     End Sub
     ''' <summary>
     ''' Defaults for a new profile: password auth, port 350, remember password on, not secure, not
-    ''' default. The name field is unlocked here; showcondetail locks it for editing.
+    ''' default. The name field is unlocked and Button3 set to add here; showcondetail locks it for
+    ''' editing.
     ''' </summary>
     Private Sub clearcondetail()
+        Button3.Text = "新增"
         usernametxt.BackColor = Color.White
         passwordtxt.BackColor = Color.White
         bindiptxt.BackColor = Color.Gray
@@ -167,7 +169,6 @@ Public Class SystemSetup
                 confignametxt.BackColor = Color.Gray
                 confignametxt.Enabled = False
                 serveriptxt.Text = _etermconfig(i, 1)
-                porttxt.Text = _etermconfig(i, 2)
                 ' Address auth (0) shows the bind IP from column 9 and blanks the credentials. Any
                 ' other value loads the user name and password.
                 If Val(_etermconfig(i, 3)) = 0 Then
@@ -199,6 +200,8 @@ Public Class SystemSetup
                 Else
                     securitytxt.Checked = True
                 End If
+                ' After the secure flag, whose change resets the port.
+                porttxt.Text = _etermconfig(i, 2)
                 baktxt.Text = _etermconfig(i, 7)
                 If Val(_etermconfig(i, 8)) = 0 Then
                     defaulttxt.Checked = False
@@ -244,8 +247,7 @@ Public Class SystemSetup
                 Dim position As Integer = 0
                 ' After this loop, position is the count of filled rows, which is the first free
                 ' slot. A name already in use is rejected. If every row is taken, position is
-                ' UBound+1, so the array writes below throw and the Catch reports the failure
-                ' after the ini keys have already been written.
+                ' UBound+1, and the failure is reported before anything is written.
                 For i As Integer = 0 To UBound(_etermconfig, 1)
                     If _etermconfig(i, 0) = "" Then
                         Exit For
@@ -257,6 +259,11 @@ Public Class SystemSetup
                     End If
                     position += 1
                 Next
+                If position > UBound(_etermconfig, 1) Then
+                    MsgBox("添加失败!")
+                    des.EncryptFile(Application.StartupPath & "\config.ini")
+                    Exit Sub
+                End If
                 ' Every key goes into a section named by the trimmed profile name.
                 configini.WriteValue(Trim(confignametxt.Text), "CONFIGNAME", Trim(confignametxt.Text))
                 configini.WriteValue(Trim(confignametxt.Text), "SERVER_IP", Trim(serveriptxt.Text))
@@ -720,7 +727,7 @@ Public Class SystemSetup
 
     ''' <summary>
     ''' This also fires when clearcondetail or showcondetail sets Checked in code, but only if the
-    ''' state actually changes. Each time, porttxt is reset to 443 or 350.
+    ''' state actually changes. Each time, porttxt is reset to 443 or 350; both set the port after.
     ''' </summary>
     Private Sub securitytxt_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles securitytxt.CheckedChanged
         If securitytxt.Checked Then

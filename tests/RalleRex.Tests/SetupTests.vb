@@ -71,6 +71,27 @@ Public Class SetupTests
     End Sub
 
     <Fact>
+    Public Sub TheTabHeaderAfterAnEditStartsANewProfile()
+        form.Button1.PerformClick()
+        form.confignametxt.Text = "本地"
+        form.Button3.PerformClick()
+        ClickTab(0)
+        form.ConfigView1.Items(0).Selected = True
+        form.Button4.PerformClick()
+        ClickTab(1)
+        form.confignametxt.Text = "备用"
+        form.Button3.PerformClick()
+        Assert.Equal({"操作成功!", "操作成功!"}, boxes.Texts)
+        Assert.Equal({"本地", "备用"}, {_etermconfig(0, 0), _etermconfig(1, 0)})
+    End Sub
+
+    ''' <summary>A click on a tab's header.</summary>
+    Private Sub ClickTab(ByVal index As Integer)
+        form.TabControl1.SelectedIndex = index
+        GetType(SystemSetup).GetMethod("TabControl1_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form.TabControl1, EventArgs.Empty})
+    End Sub
+
+    <Fact>
     Public Sub PrintAndReceiptSettingsAreSavedAndReadBackByGet3in1info()
         NowMainWin = New MainWin
         form.TabControl1.SelectedIndex = 2
