@@ -34,10 +34,10 @@ Partial Public Class DetrPrint
 
     Public Sub detrcmd(ByVal tktno As String, ByVal reception As String, ByVal detrtype As String)
         If detrtype = "方式1" Then
-            ' Inserts a dash after the first three characters and keeps the last ten. For example,
-            ' 7812345678901 becomes 781-2345678901.
+            ' Inserts a dash after the first three characters. For example, 7812345678901 becomes
+            ' 781-2345678901.
             If Mid(tktno, 4, 1) <> "-" Then
-                tktno = Left(tktno, 3) & "-" & Right(tktno, 10)
+                tktno = Left(tktno, 3) & "-" & Mid(tktno, 4)
             End If
 
             ' Only the 3 + dash + 10 form, 14 characters, is queried.

@@ -566,18 +566,18 @@ Module Module1
         Next
     End Sub
     ''' <summary>
-    ''' Any failed read ends the whole load silently. CBool of an empty or non-Boolean value throws,
-    ''' and every setting after that line keeps its earlier value.
+    ''' Any failed read ends the whole load silently. The switches are read as numbers, so an empty
+    ''' or non-numeric value is off instead of ending the load.
     ''' </summary>
     Public Sub get3in1info()
         Try
             Dim MyIni As Cini = New Cini(Application.StartupPath & "\3in1.ini")
             def_printer = MyIni.ReadValue("PRINTER", "PRINTERNAME")
-            islpt = CBool(MyIni.ReadValue("PRINTER", "ISLPT"))
+            islpt = CBool(Val(MyIni.ReadValue("PRINTER", "ISLPT")))
             lptno = MyIni.ReadValue("PRINTER", "PRINTPORT")
             leftblank = Val(MyIni.ReadValue("PRINTER", "LEFTBLANK"))
             topblank = Val(MyIni.ReadValue("PRINTER", "TOPBLANK"))
-            cpnr = CBool(MyIni.ReadValue("PNRSYSTEM", "CPNR"))
+            cpnr = CBool(Val(MyIni.ReadValue("PNRSYSTEM", "CPNR")))
             beginno = Val(MyIni.ReadValue("INVOICENO", "STARTNO"))
             endno = Val(MyIni.ReadValue("INVOICENO", "ENDNO"))
             nowno = MyIni.ReadValue("INVOICENO", "NOWNO")
@@ -590,7 +590,7 @@ Module Module1
             paperwidth = MyIni.ReadValue("PAPER", "PAPERWIDTH")
             invoicelang = MyIni.ReadValue("INVOICESETUP", "LANG")
             invoiceformat = MyIni.ReadValue("INVOICESETUP", "MODE")
-            showprice = CBool(MyIni.ReadValue("INVOICESETUP", "PRICEVIEW"))
+            showprice = CBool(Val(MyIni.ReadValue("INVOICESETUP", "PRICEVIEW")))
             ' Only a numeric value other than 0 turns local agent info on; empty or non-numeric
             ' text reads as 0.
             If (Val(MyIni.ReadValue("INVOICESETUP", "USELOCALINFO"))) = 0 Then
@@ -1169,7 +1169,7 @@ Module Module1
 
         If dates.Length <= 5 Then
             outdate = dates & Now.Year
-            If CDate(DateValue(outdate)) < Now Then
+            If CDate(DateValue(outdate)) < Today Then
                 outdate = dates & Now.AddYears(1).Year
             End If
         Else
@@ -1466,8 +1466,8 @@ Module Module1
                 mycontentnum = i.ToString
 
                 If mycontentnum.Length < 10 Then
-                    For k As Integer = mycontentnum.Length To 10
-                        mycontentnum = mycontentnum & "0"
+                    For k As Integer = mycontentnum.Length To 9
+                        mycontentnum = "0" & mycontentnum
                     Next
 
                 End If

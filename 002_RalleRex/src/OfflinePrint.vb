@@ -240,10 +240,10 @@ Public Class OfflinePrint
             .vaa0.Text = vaa(0)
             .fallow0.Text = fallow(0)
 
-            .station2.Text = station(1)
+            .station2.Text = station(2)
             .fromz1.Text = fromz(1)
             .fromc1.Text = fromz(1)
-            .station3.Text = station(2)
+            .station3.Text = station(3)
             .carrier1.Text = carrier(1)
             .flight1.Text = flight(1)
             .class1.Text = fclass(1)
@@ -253,10 +253,10 @@ Public Class OfflinePrint
             .vaa1.Text = vaa(1)
             .fallow1.Text = fallow(1)
 
-            .station4.Text = station(3)
+            .station4.Text = station(4)
             .fromz2.Text = fromz(2)
             .fromc2.Text = fromz(2)
-            .station5.Text = station(4)
+            .station5.Text = station(5)
             .carrier2.Text = carrier(2)
             .flight2.Text = flight(2)
             .class2.Text = fclass(2)
@@ -266,10 +266,10 @@ Public Class OfflinePrint
             .vaa2.Text = vaa(2)
             .fallow2.Text = fallow(2)
 
-            .station6.Text = station(5)
+            .station6.Text = station(6)
             .fromz3.Text = fromz(3)
             .fromc3.Text = fromz(3)
-            .station7.Text = station(6)
+            .station7.Text = station(7)
             .carrier3.Text = carrier(3)
             .flight3.Text = flight(3)
             .class3.Text = fclass(3)
@@ -279,10 +279,10 @@ Public Class OfflinePrint
             .vaa3.Text = vaa(3)
             .fallow3.Text = fallow(3)
 
-            .station8.Text = station(7)
+            .station8.Text = station(8)
             .fromz4.Text = fromz(4)
             .fromc4.Text = fromz(4)
-            .station9.Text = station(8)
+            .station9.Text = station(9)
 
             .tnumber.Text = tno
             ' The first three characters are the currency, and the rest is the amount.

@@ -23,6 +23,14 @@ Public Class ReceiptTests
         Assert.Equal({"999-1234567890", "999-1234567891", "999-1234567892"}, GetConTkt("999-1234567890-92").ToArray())
         ' A smaller end suffix runs into the next block of leading digits.
         Assert.Equal(5, GetConTkt("999-1234567898/02").Count)
+        ' A serial that starts with zero keeps its ten digits.
+        Assert.Equal({"999-0123456789", "999-0123456790"}, GetConTkt("999-0123456789-90").ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DayAndMonthOfTodayStayInThisYear()
+        Dim today As String = Now.ToString("ddMMM", Globalization.CultureInfo.InvariantCulture).ToUpper()
+        Assert.Equal(today & Now.Year, formatdate(today))
     End Sub
 
     <Fact>
@@ -58,6 +66,16 @@ Public Class ReceiptTests
             Assert.Equal("YQ", op.ftaxtype.Text)
             Assert.Equal("2960.00", op.ftotal.Text)
             Assert.Equal("999-1234567890", op.tnumber.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfflinePrintShowsEachSegmentsStationsOnItsRow()
+        Dim two As String = Detr.Replace("  TO: CAN", "O TO:2CAN CA    1302  F 25MAR 1400 OK F          25MAR /25MAR  40K OPEN FOR USE" & vbCr & "     T1T3 RL:JQ8T7P  /      1E" & vbCr & "  TO: PEK")
+        Using op As New OfflinePrint()
+            op.addtktno("999-1234567890", two)
+            Assert.Equal({"T3", "", "T1", "T3"}, {op.station0.Text, op.station1.Text, op.station2.Text, op.station3.Text})
+            Assert.Equal("CA1302", op.flight1.Text)
         End Using
     End Sub
 
