@@ -35,25 +35,31 @@ Partial Public Class PNRSMS
         End Try
     End Sub
     Private Sub smssend(ByVal smsobj As smsobject)
-        Dim etservice As New ETservice.itermAPIClient
-        Dim tel As String = smsobj._tel
-        Dim content As String = smsobj._content
-        Dim telcount As Integer = Split(tel, ",").Count
-        If telcount = 0 Then telcount = 1
-        ' A message holds 65 characters, rounded up, times the number of comma-separated numbers.
-        ' For example, 131 characters to 2 numbers gives 3 × 2 = 6.
-        Dim smscount As Integer = RoundCount(content.Length / 65) * telcount
-        Dim reponse As String = etservice.ClientSendsms(_nowsmsuser, _nowsmspass, tel, content, _nowsmssign, smscount)
-        '发送成功后，隐藏label
-        Dim asy0 As New invisiblecallback(AddressOf invisible)
-        ' smssend runs on a pool thread, so the label is hidden through Invoke on the UI thread.
-        Me.Invoke(asy0)
-        ' The service reply must match this text exactly to count as success.
-        If reponse = "Send Success!" Then
-            MsgBox("发送成功！")
-        Else
-            MsgBox(reponse)
-        End If
+        Try
+            Dim etservice As New ETservice.itermAPIClient
+            Dim tel As String = smsobj._tel
+            Dim content As String = smsobj._content
+            Dim telcount As Integer = Split(tel, ",").Count
+            If telcount = 0 Then telcount = 1
+            ' A message holds 65 characters, rounded up, times the number of comma-separated numbers.
+            ' For example, 131 characters to 2 numbers gives 3 × 2 = 6.
+            Dim smscount As Integer = RoundCount(content.Length / 65) * telcount
+            Dim reponse As String = etservice.ClientSendsms(_nowsmsuser, _nowsmspass, tel, content, _nowsmssign, smscount)
+            etservice.Close()
+            '发送成功后，隐藏label
+            Dim asy0 As New invisiblecallback(AddressOf invisible)
+            ' smssend runs on a pool thread, so the label is hidden through Invoke on the UI thread.
+            Me.Invoke(asy0)
+            ' The service reply must match this text exactly to count as success.
+            If reponse = "Send Success!" Then
+                MsgBox("发送成功！")
+            Else
+                MsgBox(reponse)
+            End If
+        Catch ex As Exception
+            Debug.WriteLine(ex.Message.ToString)
+            MsgBox("发生错误!")
+        End Try
     End Sub
     Private Sub invisible()
         Label10.Visible = False
@@ -70,6 +76,7 @@ Partial Public Class PNRSMS
         If start = 0 Then
             start = InStr(pnrcont, "0.")
         End If
+        If start = 0 Then Return "pnr信息提取有误，请确认pnr有效且已授权!"
 
         ' The name block is everything between the first "1." (or "0.") and the booking code typed
         ' on the form. The match ignores case.
@@ -335,6 +342,7 @@ Partial Public Class PNRSMS
             Dim etserice As New ETservice.itermAPIClient
             Dim smsleftsum As String = ""
             smsleftsum = etserice.QueryLeftsms(_nowsmsuser, _nowsmspass)
+            etserice.Close()
             Dim asy As New showleftcallback(AddressOf showleft)
             Me.Invoke(asy, smsleftsum)
         Catch ex As Exception
@@ -344,9 +352,10 @@ Partial Public Class PNRSMS
     End Sub
     Private Sub showleft(ByVal leftsum As String)
         ' Only this exact reply from the service is treated as bad credentials, and it also
-        ' disables the content box.
+        ' disables the content box until a later check succeeds.
         If leftsum <> "短信用户名或密码不正确!" Then
             Label8.Text = "您的短信余额：" & leftsum & "条"
+            smscontent.Enabled = True
         Else
             Label8.Text = leftsum
             smscontent.Enabled = False

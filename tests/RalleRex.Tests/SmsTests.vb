@@ -18,6 +18,9 @@ Public Class SmsTests
             Dim ana As New Anapnr(Nothing, sms, "HXYZ12")
             ana.checkpnrinfo(Reply)
             Assert.Equal("ZHANGSAN,LISI 国航CA1501/3月15日/周六/北京首都机场T3航站楼08:30-上海虹桥机场T2航站楼10:40,请注意提前登机/编号HXYZ12", sms.smscontent.Text)
+            ' A reply without a passenger index gives the message, not an error.
+            sms.updatedata("NO PNR")
+            Assert.Equal("pnr信息提取有误，请确认pnr有效且已授权!", sms.smscontent.Text)
         End Using
     End Sub
 
@@ -42,6 +45,29 @@ Public Class SmsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SendWithoutTheServiceTellsOfTheError()
+        Using sms As New PNRSMS
+            sms.Handle.ToString()
+            Dim send As MethodInfo = GetType(PNRSMS).GetMethod("smssend", BindingFlags.NonPublic Or BindingFlags.Instance)
+            ' No service answers here: the send's own pool-thread work, run on this thread.
+            Assert.Equal("发生错误!", MessageOf(Sub() send.Invoke(sms, {New PNRSMS.smsobject With {._tel = "13800138000", ._content = "航班提醒"}})))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SmsAccountIsReadPastAnEmptySwitch()
+        Dim dir As String = AppFolder.Make()
+        Try
+            File.WriteAllLines(Path.Combine(dir, "3in1.ini"), {"[PRINTER]", "ISLPT=", "[SMS]", "SMSUSER=agent01"})
+            _nowsmsuser = ""
+            get3in1info()
+            Assert.Equal("agent01", _nowsmsuser)
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ''' <summary>Raises a button's Click as a user's click does, on a form that is not shown.</summary>
     Friend Shared Sub Click(ByVal b As Button)
         GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b, {EventArgs.Empty})
@@ -61,8 +87,11 @@ Public Class SmsTests
                                Next
                            End Sub
         t.Start()
-        action()
-        t.Dispose()
+        Try
+            action()
+        Finally
+            t.Dispose()
+        End Try
         Return text
     End Function
 End Class
