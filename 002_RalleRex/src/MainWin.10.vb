@@ -226,7 +226,7 @@ Partial Public Class MainWin
             " } }</script> </head>   " & _
             priceresult & _
             " </div></body> </html>"
-            My.Computer.FileSystem.WriteAllText("airlineprice.html", webstr, False)
+            My.Computer.FileSystem.WriteAllText(exepath & "airlineprice.html", webstr, False)
             airlinewba.Parent = SplitContainerEx1.Panel2
             airlinewba.Dock = DockStyle.Fill
             '设置web控件          
@@ -419,9 +419,10 @@ Partial Public Class MainWin
             InStr(e.KeyCode.ToString, "Menu", CompareMethod.Text) = 0 Then
             If e.KeyCode <> Keys.Left And e.KeyCode <> Keys.Up And e.KeyCode <> Keys.Right _
                 And e.KeyCode <> Keys.Down And e.KeyCode <> Keys.Escape And e.KeyCode <> Keys.Back Then
-                ' "ProcessKey" is the key an IME reports while composing, so it is left alone.
-                If e.KeyCode.ToString <> "ProcessKey" And overwriteMode = True Then
-                    If DirectCast(sender, RichtextboxEx).SelectionLength = 0 And DirectCast(sender, RichtextboxEx).SelectionStart < DirectCast(sender, RichtextboxEx).SelectionLength Then
+                ' "ProcessKey" is the key an IME reports while composing, so it is left alone, as
+                ' are Enter and keys held with Ctrl or Alt: only a typed character replaces the next.
+                If e.KeyCode.ToString <> "ProcessKey" And overwriteMode = True And e.KeyCode <> Keys.Enter And Not e.Control And Not e.Alt Then
+                    If DirectCast(sender, RichtextboxEx).SelectionLength = 0 And DirectCast(sender, RichtextboxEx).SelectionStart < DirectCast(sender, RichtextboxEx).TextLength Then
                         DirectCast(sender, RichtextboxEx).SelectionLength = 1
                         SendKeys.Send("{left}")
                     End If

@@ -119,16 +119,17 @@ Partial Class MainWin
                         ' stays in the text. CompareMethod.Text also matches "#SS:".
                         a = InStr(tmpstr, "#ss:", CompareMethod.Text)
                         If a <= 0 Then Exit While
-                        If InStr(a + 1, tmpstr, "PNR:#", CompareMethod.Text) > 0 Then
+                        If InStr(a + 1, tmpstr, "#") = InStr(a + 1, tmpstr, "PNR:#", CompareMethod.Text) + 4 Then
                             b = InStr(a + 1, tmpstr, "#", CompareMethod.Text)
-                            ' A "#ss:" marker followed anywhere later by "PNR:#" is removed
-                            ' through its closing "#" plus six more characters. Example: a = 1, b
-                            ' = 10 removes 16 characters from index 0.
-                            tmpstr = tmpstr.Remove(a - 1, b - a + 7)
+                            ' A "#ss:" marker that closes at the "#" of "PNR:#" is removed through
+                            ' that "#" plus the six characters of the booking code, or to the end
+                            ' of the text where it ends sooner. Example: a = 1, b = 10 removes 16
+                            ' characters from index 0.
+                            tmpstr = tmpstr.Remove(a - 1, Math.Min(b - a + 7, tmpstr.Length - a + 1))
                         Else
                             b = InStr(a + 1, tmpstr, "#", CompareMethod.Text)
                             If b <= 0 Then Exit While
-                            ' Without "PNR:#" later, only "#ss:" through the next "#" is removed.
+                            ' Otherwise only "#ss:" through the next "#" is removed.
                             ' Example: a = 5, b = 12 removes 8 characters from index 4.
                             tmpstr = tmpstr.Remove(a - 1, b - a + 1)
                         End If
@@ -173,9 +174,9 @@ Partial Class MainWin
 
                         a = InStr(tmpstr, "#ss:", CompareMethod.Text)
                         If a <= 0 Then Exit While
-                        If InStr(a + 1, tmpstr, "PNR:#", CompareMethod.Text) > 0 Then
+                        If InStr(a + 1, tmpstr, "#") = InStr(a + 1, tmpstr, "PNR:#", CompareMethod.Text) + 4 Then
                             b = InStr(a + 1, tmpstr, "#", CompareMethod.Text)
-                            tmpstr = tmpstr.Remove(a - 1, b - a + 7)
+                            tmpstr = tmpstr.Remove(a - 1, Math.Min(b - a + 7, tmpstr.Length - a + 1))
                         Else
                             b = InStr(a + 1, tmpstr, "#", CompareMethod.Text)
                             If b <= 0 Then Exit While

@@ -36,9 +36,9 @@ Public Class ShortCut
     End Sub
 
     ''' <summary>
-    ''' This must stay the exact inverse of keytocode, and every name it returns must also be an
-    ''' entry in ComboBox1. Otherwise an edited row would not show its key or pass the duplicate
-    ''' check.
+    ''' This must stay the inverse of keytocode ("`" and "~" both name the key 192, shown as
+    ''' "~"), and every name it returns must also be an entry in ComboBox1. Otherwise an edited row
+    ''' would not show its key or pass the duplicate check.
     ''' </summary>
     Private Function codetokey(ByVal keycode As Integer) As String
 
@@ -92,6 +92,16 @@ Public Class ShortCut
             Return "ESC"
         ElseIf keycode = 192 Then
             Return "~"
+        ElseIf keycode = Keys.OemMinus Then
+            Return "-"
+        ElseIf keycode = Keys.Oemplus Then
+            Return "="
+        ElseIf keycode = Keys.OemOpenBrackets Then
+            Return "["
+        ElseIf keycode = Keys.OemCloseBrackets Then
+            Return "]"
+        ElseIf keycode = Keys.OemPipe Then
+            Return "\"
         Else
             Return Chr(keycode)
         End If
@@ -145,8 +155,18 @@ Public Class ShortCut
             Return Keys.Down
         ElseIf key = "ESC" Then
             Return Keys.Escape
-        ElseIf key = "~" Then
+        ElseIf key = "~" Or key = "`" Then
             Return 192
+        ElseIf key = "-" Then
+            Return Keys.OemMinus
+        ElseIf key = "=" Then
+            Return Keys.Oemplus
+        ElseIf key = "[" Then
+            Return Keys.OemOpenBrackets
+        ElseIf key = "]" Then
+            Return Keys.OemCloseBrackets
+        ElseIf key = "\" Then
+            Return Keys.OemPipe
         Else
             Return Asc(key)
         End If
@@ -308,7 +328,9 @@ Public Class ShortCut
         End If
         Try
             Dim nowkey As String = ""
-            Dim opk As Integer = 0
+            ' Stays -1 when no listed row is the clicked one (none was clicked, or it has been
+            ' deleted), and the edit then fails before it changes anything.
+            Dim opk As Integer = -1
             If CheckBox1.Checked = True Then nowkey &= "CTRL+"
             If CheckBox2.Checked = True Then nowkey &= "ALT+"
             nowkey &= ComboBox1.Text

@@ -33,9 +33,9 @@ Public Class sdtranslate
                 ' 59.
                 If Mid(asplit(ig), ipos + 51, 5) = "SEAME" Then
                     seatstr = seatstr & idxnum & ". " & FormatAirline(Mid(asplit(ig), ipos + 3, 2)) & Trim(Mid(asplit(ig), ipos + 3, 6)) & " " & FormatDate(Mid(asplit(ig), ipos + 16, 5)) & "(" & FormatWeek(Mid(asplit(ig), ipos + 14, 2)) & ") " & ConvertChnAir(Mid(asplit(ig), ipos + 23, 3)) & IIf(Mid(asplit(ig), ipos + 57, 2) = "  ", "", FormatTerm(Mid(asplit(ig), ipos + 57, 2))) & "-" & ConvertChnAir(Mid(asplit(ig), ipos + 26, 3)) & IIf(Mid(asplit(ig), ipos + 59, 2) = "  ", "", FormatTerm(Mid(asplit(ig), ipos + 59, 2))) & " 起飞" & FormatTime(Mid(asplit(ig), ipos + 36, 4)) & " 到达" & FormatTime(Mid(asplit(ig), ipos + 41, 4)) & vbCrLf
-                ElseIf InStr(asplit(ig), "E ") > 0 Then
-                    ' The last "E " on the line is taken, and the terminals are read 2 and 4
-                    ' characters after it.
+                ElseIf InStr(ipos + 45, asplit(ig), "E ") > 0 Then
+                    ' The last "E " on the line, past the arrival time, is taken, and the terminals
+                    ' are read 2 and 4 characters after it.
                     iclass = InStrRev(asplit(ig), "E ")
                     If iclass > 0 Then
                         seatstr = seatstr & idxnum & ". " & FormatAirline(Mid(asplit(ig), ipos + 3, 2)) & Trim(Mid(asplit(ig), ipos + 3, 6)) & " " & FormatDate(Mid(asplit(ig), ipos + 16, 5)) & "(" & FormatWeek(Mid(asplit(ig), ipos + 14, 2)) & ") " & ConvertChnAir(Mid(asplit(ig), ipos + 23, 3)) & IIf(Mid(asplit(ig), iclass + 2, 2) = "  ", "", FormatTerm(Mid(asplit(ig), iclass + 2, 2))) & "-" & ConvertChnAir(Mid(asplit(ig), ipos + 26, 3)) & IIf(Mid(asplit(ig), iclass + 4, 2) = "  ", "", FormatTerm(Mid(asplit(ig), iclass + 4, 2))) & " 起飞" & FormatTime(Mid(asplit(ig), ipos + 36, 4)) & " 到达" & FormatTime(Mid(asplit(ig), ipos + 41, 4)) & vbCrLf

@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports RalleRex
 
 ''' <summary>The terminal's keys, editing, history, command hints and font settings.</summary>
@@ -60,6 +61,16 @@ Public Class KeysTests
         _box.SelectAll()
         _mw.RTCopy()
         Assert.Equal("  DS# YA" & ChrW(16) & "1-  CA1501", Clipboard.GetText())
+        ' A booking's code further down, its segments hidden behind it, leaves the text after
+        ' the cabin link above it whole.
+        _box.SelectionStart = _box.TextLength
+        _box.AppendText(vbLf & "  ")
+        _box.SelectionStart = _box.TextLength
+        _box.InsertLink("HX1234", "ss:CA1501*Y*16JUN*PEKSHA*0800*0;PNR:#HX1234")
+        _box.AppendText(" ")
+        _box.SelectAll()
+        _mw.RTCopy()
+        Assert.Equal("  DS# YA" & ChrW(16) & "1-  CA1501" & vbCrLf & "  HX1234 ", Clipboard.GetText())
     End Sub
 
     <Fact>
@@ -118,6 +129,53 @@ Public Class KeysTests
         allclass()
         Type(TrgCode & "ab ")
         Assert.False(Until(Function() _mw.ListBox1.Items.Count > 0, 500))
+    End Sub
+
+    <Fact>
+    Public Sub TypingInsideALineInOverwriteModeReplacesTheNextCharacter()
+        Open()
+        Dim preview As MethodInfo = GetType(MainWin).GetMethod("RichtextboxEx1_PreviewKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+        overwriteMode = True
+        _box.Text = TrgCode & "rt hx1234"
+        _box.SelectionStart = 4
+        preview.Invoke(_mw, {_box, New PreviewKeyDownEventArgs(Keys.A)})
+        Type("a")
+        Assert.Equal(TrgCode & "rt ax1234", _box.Text)
+        ' Keys with Ctrl type no character: nothing is taken to be typed over.
+        preview.Invoke(_mw, {_box, New PreviewKeyDownEventArgs(Keys.Control Or Keys.V)})
+        Assert.Equal(0, _box.SelectionLength)
+    End Sub
+
+    <Fact>
+    Public Sub TheShortcutFormPutsAPunctuationKeyOnItsKeyAndEditsOnlyAClickedRow()
+        Open()
+        Dim ini As String = Application.StartupPath & "\keyshort.ini"
+        Dim given As String = If(File.Exists(ini), File.ReadAllText(ini), Nothing)
+        File.Delete(ini)
+        getkeyfun()
+        Try
+            Using boxes As New MsgBoxAnswers, f As New ShortCut
+                f.Show()
+                f.CheckBox1.Checked = True
+                f.ComboBox1.Text = "["
+                f.TextBox1.Text = "rt"
+                f.Button1.PerformClick()
+                Assert.Equal("CTRL+[", f.ShortView1.Items(0).Text)
+                ' 修改 with no row clicked changes no row.
+                f.ComboBox1.Text = "F5"
+                f.TextBox1.Text = "i"
+                f.Button2.PerformClick()
+                Assert.Equal({"添加成功!", "修改失败!"}, boxes.Texts)
+                Assert.Equal("CTRL+[", f.ShortView1.Items(0).Text)
+            End Using
+            _box.Text = TrgCode
+            _box.SelectionStart = 1
+            GetType(MainWin).GetMethod("RichtextboxEx1_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(_mw, {_box, New KeyEventArgs(Keys.Control Or Keys.OemOpenBrackets)})
+            Assert.Equal(TrgCode & "rt", _box.Text)
+        Finally
+            If given Is Nothing Then File.Delete(ini) Else File.WriteAllText(ini, given)
+            getkeyfun()
+        End Try
     End Sub
 
     <Fact>
