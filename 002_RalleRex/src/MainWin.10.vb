@@ -103,7 +103,7 @@ Partial Public Class MainWin
             tiptext.Text = tipings & vbCrLf & vbCrLf & " 舱位:" & nowchanwei & vbCrLf & vbCrLf & " 同行扣率(参考):" & vbCrLf & " " & nowlowprice
             Panel2.Visible = True
         Else
-            If tipings = " 获取扣率" Then
+            If Trim(tipings) = "" Then
                 tipings = " 暂时无法获得扣率"
             End If
             PictureBox1.Visible = False

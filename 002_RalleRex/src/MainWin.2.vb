@@ -182,11 +182,11 @@ Partial Public Class MainWin
                 Do
                     ssPos = InStr(tempstr, "#ss:", CompareMethod.Text)
                     If Not ssPos > 0 Then Exit Do
-                    If InStr(ssPos + 1, tempstr, "PNR:#", CompareMethod.Text) > 0 Then
+                    If InStr(ssPos + 1, tempstr, "#") = InStr(ssPos + 1, tempstr, "PNR:#", CompareMethod.Text) + 4 Then
                         ssEnd = InStr(ssPos + 1, tempstr, "#", CompareMethod.Text)
-                        ' When "PNR:#" appears anywhere after the marker, six more characters past
-                        ' the closing "#" are removed as well.
-                        tempstr = tempstr.Remove(ssPos - 1, ssEnd - ssPos + 7)
+                        ' When the marker closes at the "#" of "PNR:#", the six characters of the
+                        ' booking code after it are removed as well, or those up to the end.
+                        tempstr = tempstr.Remove(ssPos - 1, Math.Min(ssEnd - ssPos + 7, tempstr.Length - ssPos + 1))
                     Else
                         ssEnd = InStr(ssPos + 1, tempstr, "#", CompareMethod.Text)
                         ' Remove takes a 0-based start, so ssPos - 1 is the "#" of "#ss:", and the

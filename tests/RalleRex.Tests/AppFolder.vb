@@ -4,8 +4,9 @@ Imports System.Threading
 ''' <summary>
 ''' Runs the program as if its exe sat in a folder of the test's own. The program reads and writes
 ''' its files beside the exe, at Application.StartupPath, which Mono takes from the process's first
-''' argument; Mono's embedding API sets that argument. Tests that use it share one collection, so
-''' they do not run at the same time.
+''' argument; Mono's embedding API sets that argument. Test classes run one at a time
+''' (xunit.runner.json), and each that writes beside the exe makes a folder of its own, since an
+''' earlier class deletes its folder when it ends.
 ''' </summary>
 Public Module AppFolder
     <DllImport("__Internal")>

@@ -7,9 +7,12 @@ Public Class KeysTests
 
     Private ReadOnly _mw As New MainWin
     Private ReadOnly _box As RichtextboxEx = _mw.RichtextboxEx1
+    ' keyshort.ini and font.ini are beside the exe, in a folder that no other test deletes.
+    Private ReadOnly dir As String = AppFolder.Make()
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _mw.Dispose()
+        Directory.Delete(dir, True)
     End Sub
 
     ''' <summary>The window's handles, made on the test's own thread as Mono's window layer wants.</summary>

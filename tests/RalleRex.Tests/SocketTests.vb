@@ -1,7 +1,6 @@
 Imports RalleRex
 
 ''' <summary>The connection (Socket) against the stand-in host stubs/EtermHost.</summary>
-<Collection("App folder")>
 Public Class SocketTests
     Implements IDisposable
 

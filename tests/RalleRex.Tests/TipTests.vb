@@ -41,8 +41,11 @@ Public Class TipTests
     Implements IClassFixture(Of SoapServices), IDisposable
 
     Private ReadOnly _mw As New MainWin
+    Private ReadOnly dir As String = AppFolder.Make()
 
     Public Sub New(ByVal services As SoapServices)
+        ' The fares page goes beside the program, at exepath, which Load sets from the exe's folder.
+        exepath = dir & Path.DirectorySeparatorChar
         Dim h As IntPtr = _mw.Handle
         ' The mouse handlers set the hand cursor over a link; the tip shows only then.
         _mw.RichtextboxEx1.Cursor = Cursors.Hand
@@ -50,6 +53,7 @@ Public Class TipTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _mw.Dispose()
+        Directory.Delete(dir, True)
     End Sub
 
     ''' <summary>A click on a link of the screen: showtooltip_efly with the link's text.</summary>
@@ -60,12 +64,12 @@ Public Class TipTests
 
     <Fact>
     Public Sub FareReplyFillsTheTipAndTheList()
-        File.Delete("airlineprice.html")
+        File.Delete(exepath & "airlineprice.html")
         ClickLink("#fd:CA1501*20DEC*PEKSHA*0800#")
         Assert.True(Until(Function() _mw.tiptext.Text.Contains("官网最低价")))
         Assert.Contains(" 舱位:CA1501*L" & vbCrLf & vbCrLf & " 官网最低价(参考):" & vbCrLf & " 680(不含税)", _mw.tiptext.Text)
         ' The airline's fares in the side panel, grouped by flight, the cheapest group first.
-        Dim page As String = File.ReadAllText("airlineprice.html")
+        Dim page As String = File.ReadAllText(exepath & "airlineprice.html")
         Assert.Matches("CA1501 08:00  L舱 680元 <ul id='U1'><li>L舱     680元</li><li>Y舱     1240元</li></ul></div>.*CA1519 10:30  K舱 740元", page)
         Assert.DoesNotContain("MU5102", page)
     End Sub

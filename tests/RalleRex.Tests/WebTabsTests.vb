@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Reflection
 Imports RalleRex
 
-''' <summary>The itinerary translation, the airline fares page and the web pages fetched through the host connection.</summary>
+''' <summary>The itinerary translation and the web pages fetched through the host connection.</summary>
 Public Class WebTabsTests
     <Fact>
     Public Sub SegmentLinesOfAnRtReplyBecomeChineseItineraryLines()
@@ -30,27 +30,6 @@ Public Class WebTabsTests
             f.Button2.PerformClick()
             Assert.Equal("", f.TextBox1.Text & f.TextBox2.Text)
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub TheAirlineFaresPageIsWrittenBesideTheProgram()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "fares-" & Guid.NewGuid().ToString("N"))
-        Dim before As String = exepath
-        Directory.CreateDirectory(dir)
-        exepath = dir & Path.DirectorySeparatorChar
-        Try
-            Using mw As New MainWin()
-                Dim h As IntPtr = mw.Handle
-                GetType(MainWin).GetMethod("Createhtml", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mw, {"CA1501,680,PEK,SHA,L,08:00", "CA1501|PEK|SHA|2025-12-20||OW|GARMETO"})
-                ' The page is opened from a pool thread through Invoke, which runs while messages are
-                ' pumped: it is let run before the window goes.
-                Until(Function() False, 1000)
-                Assert.Contains("L舱     680元", File.ReadAllText(Path.Combine(dir, "airlineprice.html")))
-            End Using
-        Finally
-            exepath = before
-            Directory.Delete(dir, True)
-        End Try
     End Sub
 
     <Fact>
