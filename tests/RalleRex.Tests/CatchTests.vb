@@ -194,9 +194,7 @@ Public Class CatchTests
                     End Try
                 End Sub) With {.IsBackground = True}
             serve.Start()
-            While Not Conn._etermconn
-                Threading.Thread.Sleep(50)
-            End While
+            Assert.True(Until(Function() Conn._etermconn))
         End Sub
 
         Private Shared Function Read(ByVal r As BinaryReader) As String
