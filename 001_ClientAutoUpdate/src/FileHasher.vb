@@ -7,14 +7,14 @@ Imports System.Security.Cryptography
 ''' MSI into that folder with the progress bar and status label following.
 ''' </summary>
 Module FileHasher
-    ' The target folder of the last IsMSINeeded call; DownloadFile saves the MSI there.
+    ' The target folder of the last IsMSICurrent call; DownloadFile saves the MSI there.
     Private targetFolder As String = ""
 
     ''' <summary>
     ''' True when an MSI in the target folder already has the expected hash (MD5, hex), so that
     ''' no update is needed; False when none has it or the folder is missing.
     ''' </summary>
-    Public Function IsMSINeeded(ByVal strHash As String, ByVal strParams As String, ByVal strLoc As String, ByVal lblStatus As Label) As Boolean
+    Public Function IsMSICurrent(ByVal strHash As String, ByVal strParams As String, ByVal strLoc As String, ByVal lblStatus As Label) As Boolean
         targetFolder = strLoc
         If strHash = "" OrElse Not Directory.Exists(strLoc) Then Return False
         For Each strFile As String In Directory.GetFiles(strLoc, "*.msi")

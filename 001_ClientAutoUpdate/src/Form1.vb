@@ -22,7 +22,7 @@ Public Class Form1
 
         '3. Determine if any file updates are required
         If Not DoNotUpdate Then
-            DoNotUpdate = FileHasher.IsMSINeeded(strMSIHash, strMSIParams, strMSILoc, lblStatus)
+            DoNotUpdate = FileHasher.IsMSICurrent(strMSIHash, strMSIParams, strMSILoc, lblStatus)
             If DoNotUpdate Then
                 Call UpdateConfiguration()
             End If
@@ -39,7 +39,7 @@ Public Class Form1
         If Not DoNotUpdate Then
             Call InstallUpdate()
 
-            End If
+        End If
 
         '6. Completed
         Call CloseApp()
@@ -85,10 +85,10 @@ Public Class Form1
             strRegMSIParams = CStr(key.GetValue(System.Configuration.ConfigurationManager.AppSettings.Item("MSIParamsRegValue"))) 'String to contain the MSI install parms
 
             If strMSIURI = "" Then
-                Return vbFalse
+                Return False
             Else
                 'Build the filepath for the target file
-                strTargetFile = CType(Microsoft.VisualBasic.Right(strMSIURI, Microsoft.VisualBasic.Len(strMSIURI) - Microsoft.VisualBasic.InStrRev(strMSIURI, "/")), String)
+                strTargetFile = Microsoft.VisualBasic.Right(strMSIURI, Microsoft.VisualBasic.Len(strMSIURI) - Microsoft.VisualBasic.InStrRev(strMSIURI, "/"))
 
                 'If required build the target MSI folder from the registry
                 If strRegMSILoc = "" Then
@@ -104,10 +104,10 @@ Public Class Form1
                 strMSIParams = strRegMSIParams
             End If
 
-            Return vbTrue
+            Return True
 
         Catch
-            Return vbFalse
+            Return False
         End Try
 
     End Function

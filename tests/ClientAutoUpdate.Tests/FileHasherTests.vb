@@ -61,22 +61,22 @@ Public Class FileHasherTests
     End Sub
 
     <Fact>
-    Public Sub IsMSINeededTellsWhetherTheFolderHoldsThePackage()
+    Public Sub IsMSICurrentTellsWhetherTheFolderHoldsThePackage()
         Dim status As New Label()
         Directory.CreateDirectory(target)
         Dim hash As String = Md5Hex(package)
-        Assert.False(FileHasher.IsMSINeeded(hash, "", Path.Combine(work, "none"), status))
+        Assert.False(FileHasher.IsMSICurrent(hash, "", Path.Combine(work, "none"), status))
         File.WriteAllBytes(Path.Combine(target, "Setup.msi"), {1, 2, 3})
-        Assert.False(FileHasher.IsMSINeeded(hash, "", target, status))
+        Assert.False(FileHasher.IsMSICurrent(hash, "", target, status))
         File.WriteAllBytes(Path.Combine(target, "Setup.msi"), package)
-        Assert.True(FileHasher.IsMSINeeded(hash.ToLower(), "", target, status))
+        Assert.True(FileHasher.IsMSICurrent(hash.ToLower(), "", target, status))
     End Sub
 
     <Fact>
     Public Sub DownloadFileSavesIntoTheTargetFolderOrFails()
         Dim bar As New ProgressBar()
         Dim status As New Label()
-        FileHasher.IsMSINeeded("x", "", target, status)
+        FileHasher.IsMSICurrent("x", "", target, status)
         Assert.True(FileHasher.DownloadFile("http://127.0.0.1:" & port & "/Setup.msi", "Setup.msi", bar, status))
         Assert.Equal(package, File.ReadAllBytes(Path.Combine(target, "Setup.msi")))
         Assert.Equal(100, bar.Value)
