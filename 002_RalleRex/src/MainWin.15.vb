@@ -238,7 +238,7 @@ chk:        For Each o As String In spop
         Public dmSize As UInt16
         Public dmDriverExtra As UInt16
         Public dmFields As UInt32
-        Public Union1 As Anonymous_7a7460d9_d99f_4e9a_9ebb_cdd10c08463d
+        Public PrinterOrDisplay As DevModePrinterOrDisplay
         Public dmColor As Short
         Public dmDuplex As Short
         Public dmYResolution As Short
@@ -249,7 +249,7 @@ chk:        For Each o As String In spop
         Public dmBitsPerPel As UInt32
         Public dmPelsWidth As UInt32
         Public dmPelsHeight As UInt32
-        Public Union2 As Anonymous_084dbe97_5806_4c28_a299_ed6037f61d90
+        Public DisplayFlagsOrNup As DevModeDisplayFlagsOrNup
         Public dmDisplayFrequency As UInt32
         Public dmICMMethod As UInt32
         Public dmICMIntent As UInt32
@@ -263,14 +263,14 @@ chk:        For Each o As String In spop
     End Structure
 
     ''' <summary>
-    ''' Printer fields (Struct1) and display fields (Struct2) share the same 16 bytes.
+    ''' Printer fields and display fields share the same 16 bytes.
     ''' </summary>
-    <StructLayout(LayoutKind.Explicit)> Public Structure Anonymous_7a7460d9_d99f_4e9a_9ebb_cdd10c08463d
-        <FieldOffset(0)> Public Struct1 As Anonymous_865d3c92_fe8c_4ee6_9601_a9eb2536957e
-        <FieldOffset(0)> Public Struct2 As Anonymous_1b5f787e_41ca_472c_8595_3484490ffe0c
+    <StructLayout(LayoutKind.Explicit)> Public Structure DevModePrinterOrDisplay
+        <FieldOffset(0)> Public Printer As DevModePrinterFields
+        <FieldOffset(0)> Public Display As DevModeDisplayFields
 
     End Structure
-    Public Structure Anonymous_865d3c92_fe8c_4ee6_9601_a9eb2536957e
+    Public Structure DevModePrinterFields
         Dim dmOrientation As Short
         Dim dmPaperSize As Short
         Dim dmPaperLength As Short
@@ -281,7 +281,7 @@ chk:        For Each o As String In spop
         Dim dmPrintQuality As Short
 
     End Structure
-    Public Structure Anonymous_1b5f787e_41ca_472c_8595_3484490ffe0c
+    Public Structure DevModeDisplayFields
         Dim dmPosition As POINTL
         Dim dmDisplayOrientation As UInt32
         Dim dmDisplayFixedOutput As UInt32
@@ -290,7 +290,7 @@ chk:        For Each o As String In spop
     ''' <summary>
     ''' dmDisplayFlags and dmNup share one 32-bit slot.
     ''' </summary>
-    <StructLayout(LayoutKind.Explicit)> Public Structure Anonymous_084dbe97_5806_4c28_a299_ed6037f61d90
+    <StructLayout(LayoutKind.Explicit)> Public Structure DevModeDisplayFlagsOrNup
         <FieldOffset(0)> Public dmDisplayFlags As UInt32
         <FieldOffset(0)> Public dmNup As UInt32
 
