@@ -120,8 +120,8 @@ Module Module1
     Public Uid As String = ""
     Public reged As Boolean = False
     ''' <summary>
-    ''' Sets TrgCode to the glyph that code page 437 shows for control byte 16. Flag 4 is
-    ''' MB_USEGLYPHCHARS; without it the byte would map to a control character instead of a visible
+    ''' Sets TrgCode to the glyph that code page 437 shows for control byte 16. Without
+    ''' MB_USEGLYPHCHARS the byte would map to a control character instead of a visible
     ''' glyph.
     ''' </summary>
     Public Sub SetTriangle()
@@ -130,9 +130,9 @@ Module Module1
         Dim strUnc As Text.StringBuilder 'Unicode 字符串    
         ' The first call passes no buffer and gets back the required length. With cbMultiByte -1
         ' the input counts as null-terminated, so the length includes the terminator.
-        nLength = MultiByteToWideChar(437, 4, ChrW(16), -1, Nothing, 0)
+        nLength = MultiByteToWideChar(437, MB_USEGLYPHCHARS, ChrW(16), -1, Nothing, 0)
         strUnc = New Text.StringBuilder(nLength)
-        nLength = MultiByteToWideChar(437, 4, ChrW(16), -1, strUnc, strUnc.Capacity)
+        nLength = MultiByteToWideChar(437, MB_USEGLYPHCHARS, ChrW(16), -1, strUnc, strUnc.Capacity)
         TrgCode = strUnc.ToString()
     End Sub
 
@@ -1059,9 +1059,7 @@ Module Module1
 
         Dim lsPrint As New ArrayList
 
-        Dim sql As String
-        sql = "SELECT * FROM Win32_Printer"
-        Dim oSearcher As New ManagementObjectSearcher(sql)
+        Dim oSearcher As New ManagementObjectSearcher("SELECT * FROM Win32_Printer")
 
         Dim oPrintCollection As ManagementObjectCollection
         oPrintCollection = oSearcher.Get
@@ -1169,7 +1167,7 @@ Module Module1
 
         If dates.Length <= 5 Then
             outdate = dates & Now.Year
-            If CDate(DateValue(outdate)) < Today Then
+            If DateValue(outdate) < Today Then
                 outdate = dates & Now.AddYears(1).Year
             End If
         Else
@@ -1215,56 +1213,56 @@ Module Module1
     ''' month returns the input unchanged.
     ''' </summary>
     Public Function anadate(ByVal idates As String, Optional ByVal needforword As Boolean = True) As String
-        Dim left As String = Mid(idates, 3, 3)
+        Dim mon As String = Mid(idates, 3, 3)
         Dim day As String = Mid(idates, 1, 2)
-        Dim month As String = Mid(idates, 6, 2)
-        If month = "" Then
+        Dim year As String = Mid(idates, 6, 2)
+        If year = "" Then
 
-            month = Now.Year
+            year = Now.Year
         End If
-        Select Case left
+        Select Case mon
 
 
             Case "JAN"
-                left = "01"
+                mon = "01"
             Case "FEB"
-                left = "02"
+                mon = "02"
             Case "MAR"
-                left = "03"
+                mon = "03"
             Case "APR"
-                left = "04"
+                mon = "04"
             Case "MAY"
-                left = "05"
+                mon = "05"
             Case "JUN"
-                left = "06"
+                mon = "06"
             Case "JUL"
-                left = "07"
+                mon = "07"
             Case "AUG"
-                left = "08"
+                mon = "08"
             Case "SEP"
-                left = "09"
+                mon = "09"
             Case "OCT"
-                left = "10"
+                mon = "10"
             Case "NOV"
-                left = "11"
+                mon = "11"
             Case "DEC"
-                left = "12"
+                mon = "12"
 
             Case Else
                 Return idates
         End Select
 
-        If (Val(Now.Month) - Val(left) = 1) Then
-            Return month & "-" & left & "-" & day
-        ElseIf (Val(Now.Month) - Val(left) > 1) And (month = "") And needforword Then
-            month = Now.AddDays(365)
-            Return month & "-" & left & "-" & day
-        ElseIf (Val(Now.Month) = 1) And (Val(left) = 12) And (month = "") And needforword Then
-            month = Now.AddDays(365)
-            Return month & "-" & left & "-" & day
+        If (Val(Now.Month) - Val(mon) = 1) Then
+            Return year & "-" & mon & "-" & day
+        ElseIf (Val(Now.Month) - Val(mon) > 1) And (year = "") And needforword Then
+            year = Now.AddDays(365)
+            Return year & "-" & mon & "-" & day
+        ElseIf (Val(Now.Month) = 1) And (Val(mon) = 12) And (year = "") And needforword Then
+            year = Now.AddDays(365)
+            Return year & "-" & mon & "-" & day
         Else
 
-            Return month & "-" & left & "-" & day
+            Return year & "-" & mon & "-" & day
         End If
     End Function
 
@@ -1275,18 +1273,18 @@ Module Module1
     Public Function anadatenew(ByVal idates As String, Optional ByVal needforword As Boolean = True) As String
         Dim mon As String = Mid(idates, 3, 3)
         Dim day As String = Mid(idates, 1, 2)
-        Dim month As String = Mid(idates, 6, 2)
-        If month = "" Then
-            month = Now.Year
-        ElseIf month.Length = 2 Then
+        Dim year As String = Mid(idates, 6, 2)
+        If year = "" Then
+            year = Now.Year
+        ElseIf year.Length = 2 Then
             Dim nowyear As String = Now.Year
             ' A two-digit year equal to the first two digits of the current year is taken as the
             ' current year itself. Any other is prefixed with those two digits, so "26" becomes
             ' "2026" when the current year begins with "20".
-            If Left(nowyear, 2) = month Then
-                month = nowyear
+            If Left(nowyear, 2) = year Then
+                year = nowyear
             Else
-                month = Left(nowyear, 2) & month
+                year = Left(nowyear, 2) & year
 
             End If
         End If
@@ -1319,16 +1317,16 @@ Module Module1
                 mon = "12"
 
             Case Else
-                ' Unrecognised month text returns the input unchanged.
+                ' Unrecognised year text returns the input unchanged.
                 Return idates
         End Select
 
-        Dim tempstr As String = month & "-" & mon & "-" & day
+        Dim tempstr As String = year & "-" & mon & "-" & day
 
 
         ' A date before today is pushed a year forward. The result is then a Date turned back into
         ' text by the current culture, so its layout can differ from "yyyy-MM-dd".
-        If CDate(DateValue(tempstr)) < Today() Then
+        If DateValue(tempstr) < Today() Then
             tempstr = CDate(tempstr).AddYears(1)
         End If
 
@@ -1537,7 +1535,7 @@ Module Module1
 
         ' True when the box has the terminal font as f0 but no Wingdings 3 entry as f1. The font
         ' table must be extended before any "\f1" switch can refer to it.
-        If InStr(rtbox.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbox.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
+        If InStr(rtbox.Rtf, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbox.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
             If txt <> "" Then
                 newRTE = New RichtextboxEx
                 newRTE.Font = New Font(nowfont, _fontsize)
@@ -1545,7 +1543,7 @@ Module Module1
                 newRTE.ForeColor = Color.FromArgb(Val(_fontcolor))
                 Debug.WriteLine("1 " & Now & " " & Now.Millisecond)
 
-                newRTE.Rtf = rtbox.Rtf.Clone
+                newRTE.Rtf = rtbox.Rtf
                 Debug.WriteLine("2 " & Now & " " & Now.Millisecond)
 
                 newRTEstr = newRTE.Rtf
@@ -1563,11 +1561,11 @@ Module Module1
                 newRTEb.AppendText(txt)
                 newRTEb.ForeColor = Color.FromArgb(Val(_fontcolor))
 
-                If InStr(newRTEb.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(newRTEb.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
+                If InStr(newRTEb.Rtf, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(newRTEb.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
                     Dim newRTEtmpstr As String
                     ' Adds Wingdings 3 as f1 right after the f0 entry. Start 1 with count -1
                     ' replaces every match, and the binary compare keeps the escaped bytes exact.
-                    newRTEtmpstr = Replace(newRTEb.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
+                    newRTEtmpstr = Replace(newRTEb.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
                     ' Example: "\}" becomes "\f1\}\f0 ". The trailing space ends the control word,
                     ' so the next character is not read as part of "\f0".
                     newRTEtmpstr = Replace(newRTEtmpstr, "\}", "\f1\}\f0 ")
@@ -1578,7 +1576,7 @@ Module Module1
                 Else
                     ' Here Wingdings 3 already sits at index 0, so the brace switches to f0 and
                     ' ordinary text goes back to f1.
-                    If InStr(newRTEb.Rtf.ToString, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
+                    If InStr(newRTEb.Rtf, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
                         newRTEb.Rtf = Replace(newRTEb.Rtf, "\}", "\f0\}\f1 ")
                         newRTEb.Rtf = Replace(newRTEb.Rtf, "\f0\f0\}", "\f0\}")
                     Else
@@ -1599,22 +1597,22 @@ Module Module1
                 rtbox.Rtf = newRTEstr
                 Debug.WriteLine(Now & " " & Now.Millisecond)
             Else
-                If InStr(rtbox.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbox.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
+                If InStr(rtbox.Rtf, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbox.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
                     Dim rtbstr As String
 
-                    rtbstr = Replace(rtbox.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
+                    rtbstr = Replace(rtbox.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
                     rtbstr = Replace(rtbstr, "\cf0\fs32\par", "")
                     rtbstr = Replace(rtbstr, "\}", "\f1\}\f0 ")
                     rtbstr = Replace(rtbstr, "\f1\f1\}", "\f1\}")
                     rtbox.Rtf = rtbstr
 
                 Else
-                    If InStr(rtbox.Rtf.ToString, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\}", "\f0\}\f1 ")
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\f0\f0\}", "\f0\}")
+                    If InStr(rtbox.Rtf, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\}", "\f0\}\f1 ")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\f0\f0\}", "\f0\}")
                     Else
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\}", "\f1\}\f0 ")
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\f1\f1\}", "\f1\}")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\}", "\f1\}\f0 ")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\f1\f1\}", "\f1\}")
                     End If
 
                 End If
@@ -1643,14 +1641,14 @@ Module Module1
                 rtbstr.ForeColor = Color.FromArgb(Val(_fontcolor))
 
 
-                If InStr(rtbstr.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbstr.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
+                If InStr(rtbstr.Rtf, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbstr.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
                     Dim tempstr As String
-                    tempstr = Replace(rtbstr.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
+                    tempstr = Replace(rtbstr.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
                     tempstr = Replace(tempstr, "\}", "\f1\}\f0 ")
                     tempstr = Replace(tempstr, "\f1\f1\}", "\f1\}")
                     rtbstr.Rtf = tempstr
                 Else
-                    If InStr(rtbstr.Rtf.ToString, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
+                    If InStr(rtbstr.Rtf, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
                         rtbstr.Rtf = Replace(rtbstr.Rtf, "\}", "\f0\}\f1 ")
                         rtbstr.Rtf = Replace(rtbstr.Rtf, "\f0\f0\}", "\f0\}")
                     Else
@@ -1665,30 +1663,30 @@ Module Module1
 
                 ' The trailing "\par" is dropped so the inserted block does not end with an extra
                 ' line break.
-                rtbox.InsertRtf(txt, Replace(rtbstr.Rtf.ToString, "\par" & vbCrLf & "}", "}"), rtbox.TextLength)
+                rtbox.InsertRtf(txt, Replace(rtbstr.Rtf, "\par" & vbCrLf & "}", "}"), rtbox.TextLength)
             Else
-                If InStr(rtbox.Rtf.ToString, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbox.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
+                If InStr(rtbox.Rtf, "{\f1\fnil\fcharset2 Wingdings 3;}") = 0 And InStr(rtbox.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}") > 0 Then
                     Dim rtbstr As String
 
 
-                    rtbstr = Replace(rtbox.Rtf.ToString, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
+                    rtbstr = Replace(rtbox.Rtf, "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}", "{\f0\fnil\fcharset134 \'cb\'ce\'cc\'e5;}{\f1\fnil\fcharset2 Wingdings 3;}", 1, -1, CompareMethod.Binary)
                     rtbstr = Replace(rtbstr, "\cf0\fs32\par", "")
                     rtbstr = Replace(rtbstr, "\}", "\f1\}\f0 ")
                     rtbstr = Replace(rtbstr, "\f1\f1\}", "\f1\}")
                     rtbox.Rtf = rtbstr
 
                 Else
-                    If InStr(rtbox.Rtf.ToString, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
+                    If InStr(rtbox.Rtf, "{\f0\fnil\fcharset2 Wingdings 3;}") > 0 Then
 
 
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\}", "\f0\}\f1 ")
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\f0\f0\}", "\f0\}")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\}", "\f0\}\f1 ")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\f0\f0\}", "\f0\}")
 
                     Else
 
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\}", "\f1\}\f0 ")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\}", "\f1\}\f0 ")
 
-                        rtbox.Rtf = Replace(rtbox.Rtf.ToString, "\f1\f1\}", "\f1\}")
+                        rtbox.Rtf = Replace(rtbox.Rtf, "\f1\f1\}", "\f1\}")
 
                     End If
 

@@ -93,11 +93,9 @@ Public Class opensslStream
 
             ' connect the SSL struct to our connection
             SSL_set_fd(ssl_socket, _mySocket.Handle)
-            Dim i2 As Int32
 
             ' initiate SSL handshake
-            i2 = SSL_connect(ssl_socket)
-            Return i2
+            Return SSL_connect(ssl_socket)
         End If
     End Function
     Public Sub Write(ByVal data() As Byte, ByVal startindex As Int32, ByVal datalenth As Int32)

@@ -2354,8 +2354,6 @@ Public Class airportcode
     ''' call is a linear scan of up to 1146 rows, with no index or cache.
     ''' </summary>
     Public Function GetCHNAirport(ByVal str As String) As String
-        ' k only supplies the starting row, so the scan always begins at row 0.
-        Dim k As Double = 0
         ' The counter is Double because the loop limit is a Double. The values are whole numbers,
         ' so they index the array exactly. Indexing an array with a Double compiles only with
         ' Option Strict Off.
@@ -2366,7 +2364,7 @@ Public Class airportcode
         ' checked. The bound comes from the array declaration, so adding rows only needs a larger
         ' first bound there plus the filled rows. The / operator always yields a Double, which is
         ' why the counters are Double.
-        For i = k To Me._Allac.Length / 2 - 1
+        For i = 0 To Me._Allac.Length / 2 - 1
             ' Stored codes are compared with the upper-cased input, so a row can only be found if
             ' its code is stored in upper case. A row holding a lower-case code would never match.
             ' The input is not trimmed, so " PEK" or "PEK " misses and is echoed back. Example:

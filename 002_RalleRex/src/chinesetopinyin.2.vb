@@ -45,8 +45,8 @@ Partial Public Class chinesetopinyin
                     Else
                         ' Double-byte characters outside lead bytes 176–247 or trail bytes 161–254
                         ' go to the second converter.
-                        Dim debuger As New ChinesetopinyinGBK()
-                        result.Append(debuger.convert(CStr(strArr(i))))
+                        Dim gbkconverter As New ChinesetopinyinGBK()
+                        result.Append(gbkconverter.convert(CStr(strArr(i))))
                     End If
                 End If
                 i += 1
