@@ -19,17 +19,17 @@ Partial Public Class MainWin
         Panel1.Top = 50
         ' Carriage returns are removed so that all fixed offsets below count characters without
         ' them.
-        detrdata = Replace(detrdata, Chr(13), "")
+        detrdata = Replace(detrdata, vbCr, "")
         Dim conjtkt As Integer
-        Dim FSTax() As String
+        Dim fallow() As String
         Dim ctemp As String
         Dim aline() As String
-        Dim vabase() As String
-        Dim vaabase() As String
-        Dim banner() As String
+        Dim flight() As String
+        Dim fclass() As String
+        Dim fdate() As String
         Dim temp As String
         Dim utemp As String
-        Dim fallow() As String
+        Dim fbase() As String
         Dim fcline As String
         Dim sline(5) As String
         Dim stemp As String
@@ -41,16 +41,16 @@ Partial Public Class MainWin
         Dim indexS As String
         Dim rline(10) As String
         ReDim aline(4)
-        ReDim vabase(4)
-        ReDim vaabase(4)
-        ReDim banner(4)
+        ReDim flight(4)
+        ReDim fclass(4)
+        ReDim fdate(4)
         Dim atime(4) As String
-        ReDim fallow(4)
+        ReDim fbase(4)
         Dim jtotal As String
-        Dim ASTax() As String
-        Dim ASfare(4) As String
-        ReDim ASTax(4)
-        ReDim FSTax(4)
+        Dim vaa() As String
+        Dim vab(4) As String
+        ReDim vaa(4)
+        ReDim fallow(4)
         ' With this in effect, a statement that throws is skipped and the next one runs, leaving
         ' that field as it was. For example, Mid or Left can be given a negative length when a
         ' label is absent.
@@ -138,16 +138,16 @@ Partial Public Class MainWin
                         End If
 
                         aline(manyofm) = Mid(fsegment, fmpos + 6, 2)
-                        vabase(manyofm) = Mid(fsegment, fmpos + 6, 2) & Trim(Mid(fsegment, fmpos + 8, 8))
-                        vaabase(manyofm) = Trim(Mid(fsegment, fmpos + 17, 3))
+                        flight(manyofm) = Mid(fsegment, fmpos + 6, 2) & Trim(Mid(fsegment, fmpos + 8, 8))
+                        fclass(manyofm) = Trim(Mid(fsegment, fmpos + 17, 3))
                         ' Date and time are set only when the five characters at the time column
                         ' are not blank. A time of "1430" becomes "14:30", placed after the
                         ' converted date.
-                        If Trim(Mid(fsegment, fmpos + 26, 5)) <> "" Then banner(manyofm) = Module1.anadate(Trim(Mid(fsegment, fmpos + 20, 6)), True) & " " & Trim(Mid(fsegment, fmpos + 26, 2)) & ":" & Trim(Mid(fsegment, fmpos + 28, 2))
-                        fallow(manyofm) = Trim(Mid(fsegment, fmpos + 34, 3))
-                        ASfare(manyofm) = Trim(Mid(fsegment, fmpos + 45, 6))
-                        ASTax(manyofm) = Trim(Mid(fsegment, fmpos + 52, 6))
-                        FSTax(manyofm) = Trim(Mid(fsegment, fmpos + 59, 3))
+                        If Trim(Mid(fsegment, fmpos + 26, 5)) <> "" Then fdate(manyofm) = Module1.anadate(Trim(Mid(fsegment, fmpos + 20, 6)), True) & " " & Trim(Mid(fsegment, fmpos + 26, 2)) & ":" & Trim(Mid(fsegment, fmpos + 28, 2))
+                        fbase(manyofm) = Trim(Mid(fsegment, fmpos + 34, 3))
+                        vab(manyofm) = Trim(Mid(fsegment, fmpos + 45, 6))
+                        vaa(manyofm) = Trim(Mid(fsegment, fmpos + 52, 6))
+                        fallow(manyofm) = Trim(Mid(fsegment, fmpos + 59, 3))
 
                         rlstart = InStr(1, fsegment, "RL:", vbTextCompare)
                         If rlstart > 0 Then
@@ -188,13 +188,13 @@ Partial Public Class MainWin
                             End If
 
                             aline(manyofm) = Mid(fsegment, fmpos + 9, 2)
-                            vabase(manyofm) = Mid(fsegment, fmpos + 9, 2) & Trim(Mid(fsegment, fmpos + 11, 8))
-                            vaabase(manyofm) = Trim(Mid(fsegment, fmpos + 20, 3))
-                            If Trim(Mid(fsegment, fmpos + 29, 5)) <> "" Then banner(manyofm) = Module1.anadate(Trim(Mid(fsegment, fmpos + 23, 6)), True) & " " & Trim(Mid(fsegment, fmpos + 29, 2)) & ":" & Trim(Mid(fsegment, fmpos + 31, 2))
-                            fallow(manyofm) = Trim(Mid(fsegment, fmpos + 37, 3))
-                            ASfare(manyofm) = Trim(Mid(fsegment, fmpos + 48, 6))
-                            ASTax(manyofm) = Trim(Mid(fsegment, fmpos + 55, 6))
-                            FSTax(manyofm) = Trim(Mid(fsegment, fmpos + 62, 3))
+                            flight(manyofm) = Mid(fsegment, fmpos + 9, 2) & Trim(Mid(fsegment, fmpos + 11, 8))
+                            fclass(manyofm) = Trim(Mid(fsegment, fmpos + 20, 3))
+                            If Trim(Mid(fsegment, fmpos + 29, 5)) <> "" Then fdate(manyofm) = Module1.anadate(Trim(Mid(fsegment, fmpos + 23, 6)), True) & " " & Trim(Mid(fsegment, fmpos + 29, 2)) & ":" & Trim(Mid(fsegment, fmpos + 31, 2))
+                            fbase(manyofm) = Trim(Mid(fsegment, fmpos + 37, 3))
+                            vab(manyofm) = Trim(Mid(fsegment, fmpos + 48, 6))
+                            vaa(manyofm) = Trim(Mid(fsegment, fmpos + 55, 6))
+                            fallow(manyofm) = Trim(Mid(fsegment, fmpos + 62, 3))
 
                             rlstart = InStr(1, fsegment, "RL:", vbTextCompare)
                             If rlstart > 0 Then
@@ -276,49 +276,49 @@ Partial Public Class MainWin
             .fromc0.Text = sline(0)
             .station1.Text = rline(1)
             .carrier0.Text = aline(0)
-            .flight0.Text = vabase(0)
-            .class0.Text = vaabase(0)
-            .fdate0.Text = banner(0) + " " + atime(0)
-            .fbase0.Text = fallow(0)
-            .vab0.Text = ASfare(0)
-            .vaa0.Text = ASTax(0)
-            .fallow0.Text = FSTax(0)
+            .flight0.Text = flight(0)
+            .class0.Text = fclass(0)
+            .fdate0.Text = fdate(0) + " " + atime(0)
+            .fbase0.Text = fbase(0)
+            .vab0.Text = vab(0)
+            .vaa0.Text = vaa(0)
+            .fallow0.Text = fallow(0)
             .station2.Text = rline(2)
             .fromz1.Text = sline(1)
             .fromc1.Text = sline(1)
             .station3.Text = rline(3)
             .carrier1.Text = aline(1)
-            .flight1.Text = vabase(1)
-            .class1.Text = vaabase(1)
-            .fdate1.Text = banner(1) + " " + atime(1)
-            .fbase1.Text = fallow(1)
-            .vab1.Text = ASfare(1)
-            .vaa1.Text = ASTax(1)
-            .fallow1.Text = FSTax(1)
+            .flight1.Text = flight(1)
+            .class1.Text = fclass(1)
+            .fdate1.Text = fdate(1) + " " + atime(1)
+            .fbase1.Text = fbase(1)
+            .vab1.Text = vab(1)
+            .vaa1.Text = vaa(1)
+            .fallow1.Text = fallow(1)
             .station4.Text = rline(4)
             .fromz2.Text = sline(2)
             .fromc2.Text = sline(2)
             .station5.Text = rline(5)
             .carrier2.Text = aline(2)
-            .flight2.Text = vabase(2)
-            .class2.Text = vaabase(2)
-            .fdate2.Text = banner(2) + " " + atime(2)
-            .fbase2.Text = fallow(2)
-            .vab2.Text = ASfare(2)
-            .vaa2.Text = ASTax(2)
-            .fallow2.Text = FSTax(2)
+            .flight2.Text = flight(2)
+            .class2.Text = fclass(2)
+            .fdate2.Text = fdate(2) + " " + atime(2)
+            .fbase2.Text = fbase(2)
+            .vab2.Text = vab(2)
+            .vaa2.Text = vaa(2)
+            .fallow2.Text = fallow(2)
             .station6.Text = rline(6)
             .fromz3.Text = sline(3)
             .fromc3.Text = sline(3)
             .station7.Text = rline(7)
             .carrier3.Text = aline(3)
-            .flight3.Text = vabase(3)
-            .class3.Text = vaabase(3)
-            .fdate3.Text = banner(3) + " " + atime(3)
-            .fbase3.Text = fallow(3)
-            .vab3.Text = ASfare(3)
-            .vaa3.Text = ASTax(3)
-            .fallow3.Text = FSTax(3)
+            .flight3.Text = flight(3)
+            .class3.Text = fclass(3)
+            .fdate3.Text = fdate(3) + " " + atime(3)
+            .fbase3.Text = fbase(3)
+            .vab3.Text = vab(3)
+            .vaa3.Text = vaa(3)
+            .fallow3.Text = fallow(3)
             .station8.Text = rline(8)
             .fromz4.Text = sline(4)
             .fromc4.Text = sline(4)

@@ -245,9 +245,9 @@ Partial Public Class MainWin
                 If UBound(singlestrarr) > 1 Then
                     Dim ccarr(UBound(singlestrarr) - 1) As String
                     Dim depcityarr(UBound(singlestrarr) - 1) As String
-                    Dim cennotarr(UBound(singlestrarr) - 1) As String
+                    Dim cabinarr(UBound(singlestrarr) - 1) As String
                     Dim datefullarr(UBound(singlestrarr) - 1) As String
-                    Dim capnotarr(UBound(singlestrarr) - 1) As String
+                    Dim flightarr(UBound(singlestrarr) - 1) As String
 
                     Dim tmpstrarr As String()
 
@@ -261,15 +261,15 @@ Partial Public Class MainWin
                         If InStr(tmpstrarr(0), "ARNK") = 0 Then
                             ccarr(i) = Trim(Mid(tmpstrarr(0), 4, 2))
 
-                            capnotarr(i) = Trim(Strings.Right(tmpstrarr(0), tmpstrarr(0).Length - 5))
+                            flightarr(i) = Trim(Strings.Right(tmpstrarr(0), tmpstrarr(0).Length - 5))
 
                         Else
                             ccarr(i) = ""
-                            capnotarr(i) = "ARNK"
+                            flightarr(i) = "ARNK"
                         End If
 
                         depcityarr(i) = Trim(tmpstrarr(3))
-                        cennotarr(i) = Trim(tmpstrarr(1))
+                        cabinarr(i) = Trim(tmpstrarr(1))
 
                         ' A segment without a date takes the previous one's; the first segment
                         ' must have a date, or index -1 throws and "" is returned.
@@ -283,61 +283,59 @@ Partial Public Class MainWin
 
 
 
-                    Dim chaineddepcity As String = ""
-                    Dim chainedcennot As String = ""
-                    Dim chaineddatefull As String = ""
-                    Dim chainedcapnot As String = ""
-                    Dim chainedccarr As String = ""
+                    Dim chainedairway As String = ""
+                    Dim chainedroute As String = ""
+                    Dim chainedcabin As String = ""
+                    Dim chaineddate As String = ""
+                    Dim chainedflight As String = ""
                     Dim hasARNK As Boolean = False
 
 
-                    ' Here chaineddepcity collects carriers, chainedcennot the city route,
-                    ' chaineddatefull cabins, chainedcapnot dates and chainedccarr flight numbers.
                     For i = 0 To UBound(ccarr)
                         If i = 0 Then
-                            chaineddepcity = ccarr(i)
+                            chainedairway = ccarr(i)
 
                         End If
 
                         ' A carrier is added only when it differs, so a one-carrier itinerary
                         ' keeps a two-character string, which the round-trip test below relies on.
-                        If Not IsSameAirline(chaineddepcity, ccarr(i)) Then
-                            chaineddepcity = chaineddepcity & ccarr(i) '多段时的航司判断
+                        If Not IsSameAirline(chainedairway, ccarr(i)) Then
+                            chainedairway = chainedairway & ccarr(i) '多段时的航司判断
                         End If
 
                         If i = 0 Then
-                            chainedcennot = depcityarr(i)
+                            chainedroute = depcityarr(i)
                         ElseIf i > 0 Then
-                            If Trim(capnotarr(i)) = "ARNK" Then
-                                chainedcennot = chainedcennot & "///"
+                            If Trim(flightarr(i)) = "ARNK" Then
+                                chainedroute = chainedroute & "///"
                                 hasARNK = True
                             End If
 
                             ' Consecutive segments sharing a city are merged: "PEKSHA" then
                             ' "SHAPEK" gives "PEKSHAPEK". An ARNK leaves "///" at the end, so the
                             ' next pair is always appended whole.
-                            If Strings.Right(chainedcennot, 3) = Strings.Left(depcityarr(i), 3) Then
-                                chainedcennot = chainedcennot & Strings.Right(depcityarr(i), 3)
+                            If Strings.Right(chainedroute, 3) = Strings.Left(depcityarr(i), 3) Then
+                                chainedroute = chainedroute & Strings.Right(depcityarr(i), 3)
                             Else
-                                chainedcennot = chainedcennot & "///" & depcityarr(i)
+                                chainedroute = chainedroute & "///" & depcityarr(i)
                             End If
                         End If
 
-                        chaineddatefull = chaineddatefull & cennotarr(i) & "#"
-                        chainedcapnot = chainedcapnot & DateValue(datefullarr(i)) & "#"
-                        chainedccarr = chainedccarr & capnotarr(i) & "#"
+                        chainedcabin = chainedcabin & cabinarr(i) & "#"
+                        chaineddate = chaineddate & DateValue(datefullarr(i)) & "#"
+                        chainedflight = chainedflight & flightarr(i) & "#"
 
                     Next
 
-                    chainedcennot = Replace(chainedcennot, "///", "")
+                    chainedroute = Replace(chainedroute, "///", "")
 
                     ' At least one segment was added, so each string ends in "#" and is never
                     ' empty here.
-                    chaineddatefull = Strings.Left(chaineddatefull, chaineddatefull.Length - 1)
-                    chainedcapnot = Strings.Left(chainedcapnot, chainedcapnot.Length - 1)
-                    chainedccarr = Strings.Left(chainedccarr, chainedccarr.Length - 1)
+                    chainedcabin = Strings.Left(chainedcabin, chainedcabin.Length - 1)
+                    chaineddate = Strings.Left(chaineddate, chaineddate.Length - 1)
+                    chainedflight = Strings.Left(chainedflight, chainedflight.Length - 1)
 
-                    Debug.WriteLine("route:" & chainedcennot)
+                    Debug.WriteLine("route:" & chainedroute)
 
 
                     Dim i2 As Integer
@@ -345,12 +343,12 @@ Partial Public Class MainWin
 
                     ' Half the number of city codes: "PEKSHAPEK" has 3 codes, so i2 = 1 and the
                     ' turnaround city is "SHA".
-                    i2 = Fix(chainedcennot.Length / 3 / 2)
-                    If chaineddepcity.Length = 2 Then
+                    i2 = Fix(chainedroute.Length / 3 / 2)
+                    If chainedairway.Length = 2 Then
                         For i1 = 0 To i2 - 1
                             ' bincity ends True only if every city in the first half matches the
                             ' last city; with i2 = 0 the loop never runs and it stays False.
-                            If IsSameCity(Mid(chainedcennot, i1 * 3 + 1, 3), Mid(chainedcennot, ((chainedcennot.Length / 3) - 1) * 3 + 1, 3)) = False Then
+                            If IsSameCity(Mid(chainedroute, i1 * 3 + 1, 3), Mid(chainedroute, ((chainedroute.Length / 3) - 1) * 3 + 1, 3)) = False Then
                                 bincity = False
                                 Exit For
                             Else
@@ -360,10 +358,10 @@ Partial Public Class MainWin
                     End If
 
                     If bincity Then
-                        polstr = itapi.GetPolicy(chaineddepcity, "rt", Strings.Left(chainedcennot, 3), Mid(chainedcennot, i2 * 3 + 1, 3), chaineddatefull, chainedcapnot, chainedccarr, "")
+                        polstr = itapi.GetPolicy(chainedairway, "rt", Strings.Left(chainedroute, 3), Mid(chainedroute, i2 * 3 + 1, 3), chainedcabin, chaineddate, chainedflight, "")
 
 
-                        polstr = "R:" & chaineddepcity & chainedccarr & "*" & chaineddatefull & "/" & polstr
+                        polstr = "R:" & chainedairway & chainedflight & "*" & chainedcabin & "/" & polstr
 
                         Return polstr
 
@@ -375,9 +373,9 @@ Partial Public Class MainWin
                     ' Itineraries with an ARNK are also sent as "rt" even if the round-trip test
                     ' failed; other multi-segment itineraries fall through and return "".
                     If hasARNK Then
-                        polstr = itapi.GetPolicy(chaineddepcity, "rt", Strings.Left(chainedcennot, 3), Mid(chainedcennot, i2 * 3 + 1, 3), chaineddatefull, chainedcapnot, chainedccarr, "")
+                        polstr = itapi.GetPolicy(chainedairway, "rt", Strings.Left(chainedroute, 3), Mid(chainedroute, i2 * 3 + 1, 3), chainedcabin, chaineddate, chainedflight, "")
 
-                        polstr = "R:" & chaineddepcity & chainedccarr & "*" & chaineddatefull & "/" & polstr
+                        polstr = "R:" & chainedairway & chainedflight & "*" & chainedcabin & "/" & polstr
 
                         Return polstr
                     End If
@@ -421,12 +419,12 @@ Partial Public Class MainWin
                 Dim polstr As String = ""
 
                 If UBound(flightstringarr) >= 1 Then
-                    Dim deptmp As String = ""
-                    Dim arrtmp As String = ""
-                    Dim cctmp As String = ""
+                    Dim carriertmp As String = ""
+                    Dim depcitytmp As String = ""
+                    Dim arrcitytmp As String = ""
                     Dim flightdate As String = ""
-                    Dim fmtmp As String = ""
-                    Dim pnrno As String = ""
+                    Dim cabintmp As String = ""
+                    Dim flightnotmp As String = ""
                     Dim adultprice As String = ""
 
                     Dim tmpstrarr As String()
@@ -437,12 +435,12 @@ Partial Public Class MainWin
                         tmpstrarr = Split(flightstringarr(i), "*")
 
                         If InStr(tmpstrarr(0), "ARNK") = 0 Then
-                            deptmp &= "#" & Trim(Mid(tmpstrarr(0), 4, 2))
-                            arrtmp &= "#" & Strings.Left(Trim(tmpstrarr(3)), 3)
-                            cctmp &= "#" & Strings.Right(Trim(tmpstrarr(3)), 3)
-                            fmtmp &= "#" & Trim(tmpstrarr(1))
+                            carriertmp &= "#" & Trim(Mid(tmpstrarr(0), 4, 2))
+                            depcitytmp &= "#" & Strings.Left(Trim(tmpstrarr(3)), 3)
+                            arrcitytmp &= "#" & Strings.Right(Trim(tmpstrarr(3)), 3)
+                            cabintmp &= "#" & Trim(tmpstrarr(1))
                             flightdate &= "#" & anadatenew(tmpstrarr(2), True)
-                            pnrno &= "#" & Trim(Strings.Right(tmpstrarr(0), tmpstrarr(0).Length - 5))
+                            flightnotmp &= "#" & Trim(Strings.Right(tmpstrarr(0), tmpstrarr(0).Length - 5))
                             ' Field 5 is the adult price, so each segment needs at least six "*"
                             ' fields.
                             adultprice &= "#" & Trim(tmpstrarr(5))
@@ -457,18 +455,18 @@ Partial Public Class MainWin
                     ' Strips the leading "#". If every segment was skipped these are empty,
                     ' Strings.Right gets a negative length and throws, and the catch sends an
                     ' empty result.
-                    deptmp = Strings.Right(deptmp, deptmp.Length - 1)
-                    arrtmp = Strings.Right(arrtmp, arrtmp.Length - 1)
-                    cctmp = Strings.Right(cctmp, cctmp.Length - 1)
-                    fmtmp = Strings.Right(fmtmp, fmtmp.Length - 1)
+                    carriertmp = Strings.Right(carriertmp, carriertmp.Length - 1)
+                    depcitytmp = Strings.Right(depcitytmp, depcitytmp.Length - 1)
+                    arrcitytmp = Strings.Right(arrcitytmp, arrcitytmp.Length - 1)
+                    cabintmp = Strings.Right(cabintmp, cabintmp.Length - 1)
                     flightdate = Strings.Right(flightdate, flightdate.Length - 1)
-                    pnrno = Strings.Right(pnrno, pnrno.Length - 1)
+                    flightnotmp = Strings.Right(flightnotmp, flightnotmp.Length - 1)
                     adultprice = Strings.Right(adultprice, adultprice.Length - 1)
 
-                    polstr = localpolicy.Getpolicy("", arrtmp, cctmp, deptmp, pnrno, fmtmp, flightdate, "", adultprice, LCase(curuser))
+                    polstr = localpolicy.Getpolicy("", depcitytmp, arrcitytmp, carriertmp, flightnotmp, cabintmp, flightdate, "", adultprice, LCase(curuser))
 
 
-                    polstr = "R:" & deptmp & "*" & pnrno & "*" & fmtmp & "/" & polstr
+                    polstr = "R:" & carriertmp & "*" & flightnotmp & "*" & cabintmp & "/" & polstr
                 Else
 
                     ' The single flight date is passed twice.
@@ -498,12 +496,12 @@ Partial Public Class MainWin
                 ' Booking lists end with an entry the loop skips, hence "> 1" here against ">= 1"
                 ' for flights.
                 If UBound(flightstringarr) > 1 Then
-                    Dim deptmp As String = ""
-                    Dim arrtmp As String = ""
-                    Dim cctmp As String = ""
+                    Dim carriertmp As String = ""
+                    Dim depcitytmp As String = ""
+                    Dim arrcitytmp As String = ""
                     Dim flightdate As String = ""
-                    Dim fmtmp As String = ""
-                    Dim pnrno As String = ""
+                    Dim cabintmp As String = ""
+                    Dim flightnotmp As String = ""
                     Dim adultprice As String = ""
 
                     Dim tmpstrarr As String()
@@ -514,12 +512,12 @@ Partial Public Class MainWin
                         tmpstrarr = Split(flightstringarr(i), "*")
 
                         If InStr(tmpstrarr(0), "ARNK") = 0 Then
-                            deptmp &= "#" & Trim(Mid(tmpstrarr(0), 4, 2))
-                            arrtmp &= "#" & Strings.Left(Trim(tmpstrarr(3)), 3)
-                            cctmp &= "#" & Strings.Right(Trim(tmpstrarr(3)), 3)
-                            fmtmp &= "#" & Trim(tmpstrarr(1))
+                            carriertmp &= "#" & Trim(Mid(tmpstrarr(0), 4, 2))
+                            depcitytmp &= "#" & Strings.Left(Trim(tmpstrarr(3)), 3)
+                            arrcitytmp &= "#" & Strings.Right(Trim(tmpstrarr(3)), 3)
+                            cabintmp &= "#" & Trim(tmpstrarr(1))
                             flightdate &= "#" & anadatenew(tmpstrarr(2), True)
-                            pnrno &= "#" & Trim(Strings.Right(tmpstrarr(0), tmpstrarr(0).Length - 5))
+                            flightnotmp &= "#" & Trim(Strings.Right(tmpstrarr(0), tmpstrarr(0).Length - 5))
                             adultprice &= "#" & Trim(tmpstrarr(5))
 
                         Else
@@ -529,18 +527,18 @@ Partial Public Class MainWin
                     Next
 
 
-                    deptmp = Strings.Right(deptmp, deptmp.Length - 1)
-                    arrtmp = Strings.Right(arrtmp, arrtmp.Length - 1)
-                    cctmp = Strings.Right(cctmp, cctmp.Length - 1)
-                    fmtmp = Strings.Right(fmtmp, fmtmp.Length - 1)
+                    carriertmp = Strings.Right(carriertmp, carriertmp.Length - 1)
+                    depcitytmp = Strings.Right(depcitytmp, depcitytmp.Length - 1)
+                    arrcitytmp = Strings.Right(arrcitytmp, arrcitytmp.Length - 1)
+                    cabintmp = Strings.Right(cabintmp, cabintmp.Length - 1)
                     flightdate = Strings.Right(flightdate, flightdate.Length - 1)
-                    pnrno = Strings.Right(pnrno, pnrno.Length - 1)
+                    flightnotmp = Strings.Right(flightnotmp, flightnotmp.Length - 1)
                     adultprice = Strings.Right(adultprice, adultprice.Length - 1)
 
-                    polstr = localpolicy.Getpolicy(passport, arrtmp, cctmp, deptmp, pnrno, fmtmp, flightdate, "", adultprice, LCase(curuser))
+                    polstr = localpolicy.Getpolicy(passport, depcitytmp, arrcitytmp, carriertmp, flightnotmp, cabintmp, flightdate, "", adultprice, LCase(curuser))
 
 
-                    polstr = "R:" & deptmp & "*" & pnrno & "*" & fmtmp & "/" & polstr
+                    polstr = "R:" & carriertmp & "*" & flightnotmp & "*" & cabintmp & "/" & polstr
                 Else
 
                     Dim oarr = Split(flightstrarr(1), "*")
