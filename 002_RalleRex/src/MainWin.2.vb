@@ -121,15 +121,15 @@ Partial Public Class MainWin
     End Sub
 
     Public Sub show_othercmd(ByVal cmdstring As String)
-        Dim charCode As String
+        Dim charCode As Integer
         Dim selStart As Integer = RichtextboxEx1.SelectionStart
         Dim i As Integer
         For i = 0 To cmdstring.Length - 1
-            charCode = CStr(AscW(Mid(cmdstring, i + 1, 1)))
+            charCode = AscW(Mid(cmdstring, i + 1, 1))
             ' "^" (code 94) is sent as an Enter key press, and every other character is typed as
             ' WM_CHAR.
-            If CDbl(charCode) <> 94 Then
-                Module1.SendMessageW(RichtextboxEx1.Handle, WM_CHAR, CInt(charCode), 0)
+            If charCode <> 94 Then
+                Module1.SendMessageW(RichtextboxEx1.Handle, WM_CHAR, charCode, 0)
             Else
                 Module1.SendMessageW(RichtextboxEx1.Handle, WM_KEYDOWN, VK_RETURN, 0)
             End If

@@ -31,7 +31,7 @@ Partial Public Class MainWin
             ' Cuts the block back to the last carriage return before the marker, so the line
             ' holding the marker is left out. With none after the first name, the block runs up to
             ' the marker.
-            If InStrRev(result, Chr(13), iend) > i Then iend = InStrRev(result, Chr(13), iend)
+            If InStrRev(result, vbCr, iend) > i Then iend = InStrRev(result, vbCr, iend)
             Dim part As String = Mid(result, i, iend - i)
             Dim array() As String
             ' Splitting on "." leaves the leading "1" in array(0). Each later segment is a name
@@ -68,7 +68,7 @@ Partial Public Class MainWin
     ''' </summary>
     Private Sub UpdateIDinfo(ByVal cmdstr As String)
         cmdstr = UCase(cmdstr)
-        Dim buff() As String = Split(cmdstr, Chr(13))
+        Dim buff() As String = Split(cmdstr, vbCr)
         Dim idnumber As String = ""
         Dim hkpos As Integer = 0
         Dim hksplit As Integer = 1

@@ -6,8 +6,6 @@ Partial Public Class MainWin
     Inherits System.Windows.Forms.Form
 
     Private isprinted As Boolean
-    ' VK_RETURN and WM_SETTEXT (MainWin.2) are used below only as column indexes into
-    ' _etermconfig: VK_RETURN is 13 and WM_SETTEXT is 12, not key or message codes.
 
     Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
@@ -155,18 +153,17 @@ Partial Public Class MainWin
                     ProgressBar2.Value = 0
                     ' The last argument is the counter in column 13. Val turns an empty or
                     ' non-numeric value into 0, so a new profile starts at 0.
-                    startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, VK_RETURN))))
+                    startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, 13))))
                     ' The user name from column 4 is stored in upper case.
                     curuser = UCase(_etermconfig(i, 4))
                     ctinfo = _etermconfig(i, 11)
-                    ' Column 12 is read through WM_SETTEXT, whose value is 12.
-                    officeinfo = _etermconfig(i, WM_SETTEXT)
+                    officeinfo = _etermconfig(i, 12)
                     TabControl1.TabPages(0).Text = _etermconfig(i, 0)
                     Tabpage1Title = _etermconfig(i, 0)
                     ' The counter is written back as text, one higher than the value just passed.
                     ' For example, "4" is passed as 4 and stored as "5", so the next connection
                     ' gets a new value.
-                    _etermconfig(i, VK_RETURN) = CStr(Val(_etermconfig(i, VK_RETURN)) + 1)
+                    _etermconfig(i, 13) = CStr(Val(_etermconfig(i, 13)) + 1)
 
                     RichtextboxEx1.Text = ""
 
@@ -203,13 +200,13 @@ Partial Public Class MainWin
                         ProgressBar2.Location = New System.Drawing.Point(CInt(Me.Width / 2 - ProgressBar2.Width / 2), 150)
                         ProgressBar2.Visible = True
                         ProgressBar2.Value = 0
-                        startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, VK_RETURN))))
+                        startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, 13))))
                         curuser = UCase(_etermconfig(i, 4))
                         ctinfo = _etermconfig(i, 11)
-                        officeinfo = _etermconfig(i, WM_SETTEXT)
+                        officeinfo = _etermconfig(i, 12)
                         TabControl1.TabPages(0).Text = _etermconfig(i, 0)
                         Tabpage1Title = _etermconfig(i, 0)
-                        _etermconfig(i, VK_RETURN) = CStr(Val(_etermconfig(i, VK_RETURN)) + 1)
+                        _etermconfig(i, 13) = CStr(Val(_etermconfig(i, 13)) + 1)
                         Me.Text = "GarmeTo Client[" & _etermconfig(i, 0) & "]"
                         ToolStripSplitButton1.Enabled = False
                         ToolStripButton1.Enabled = True
@@ -285,13 +282,13 @@ Partial Public Class MainWin
                     ProgressBar2.Location = New System.Drawing.Point(CInt(Me.Width / 2 - ProgressBar2.Width / 2), 150)
                     ProgressBar2.Visible = True
                     ProgressBar2.Value = 0
-                    startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, VK_RETURN))))
+                    startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, 13))))
                     curuser = UCase(_etermconfig(i, 4))
                     ctinfo = _etermconfig(i, 11)
-                    officeinfo = _etermconfig(i, WM_SETTEXT)
+                    officeinfo = _etermconfig(i, 12)
 
                     TabControl1.TabPages(0).Text = _etermconfig(i, 0)
-                    _etermconfig(i, VK_RETURN) = CStr(Val(_etermconfig(i, VK_RETURN)) + 1)
+                    _etermconfig(i, 13) = CStr(Val(_etermconfig(i, 13)) + 1)
                     ToolStripSplitButton1.Enabled = False
                     ToolStripButton1.Enabled = True
                     Exit For
@@ -317,13 +314,13 @@ Partial Public Class MainWin
                         ProgressBar2.Location = New System.Drawing.Point(CInt(Me.Width / 2 - ProgressBar2.Width / 2), 150)
                         ProgressBar2.Visible = True
                         ProgressBar2.Value = 0
-                        startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, VK_RETURN))))
+                        startsocket = New Socket(_etermconfig(i, 0), _etermconfig(i, 1), _etermconfig(i, 2), _etermconfig(i, 3), _etermconfig(i, 4), _etermconfig(i, 5), _etermconfig(i, 9), _etermconfig(i, 7), _etermconfig(i, 6), Me, CInt(Val(_etermconfig(i, 13))))
                         curuser = UCase(_etermconfig(i, 4))
                         ctinfo = _etermconfig(i, 11)
-                        officeinfo = _etermconfig(i, WM_SETTEXT)
+                        officeinfo = _etermconfig(i, 12)
                         TabControl1.TabPages(0).Text = _etermconfig(i, 0)
                         Tabpage1Title = _etermconfig(i, 0)
-                        _etermconfig(i, VK_RETURN) = CStr(Val(_etermconfig(i, VK_RETURN)) + 1)
+                        _etermconfig(i, 13) = CStr(Val(_etermconfig(i, 13)) + 1)
                         Me.Text = "GarmeTo Client[" & _etermconfig(i, 0) & "]"
                         ToolStripSplitButton1.Enabled = False
                         ToolStripButton1.Enabled = True
@@ -498,15 +495,13 @@ Partial Public Class MainWin
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
-        Dim tmpmsgbox As MsgBoxResult
         Dim j As Integer
         Try
             If ComboBox1.Text = "打印国内报销凭证" Or ComboBox1.Text = "打印国际报销凭证" Then
                 ' Reprinting the same data needs explicit confirmation. Cancel is the default
                 ' button, so pressing Enter does not reprint.
                 If isprinted = True Then
-                    tmpmsgbox = MsgBox("已经打印过该页，是否需要重新打印?", MsgBoxStyle.OkCancel + MsgBoxStyle.DefaultButton2)
-                    If tmpmsgbox = MsgBoxResult.Cancel Then
+                    If MsgBox("已经打印过该页，是否需要重新打印?", MsgBoxStyle.OkCancel + MsgBoxStyle.DefaultButton2) = MsgBoxResult.Cancel Then
                         Exit Sub
                     End If
                 End If

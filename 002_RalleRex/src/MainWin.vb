@@ -178,8 +178,7 @@ Partial Public Class MainWin
         If _fontsize = "" Then
             RichtextboxEx1.Font = New Font(nowfont, 12)
         Else
-            Dim f As Single = CType(Val(_fontsize), Single)
-            RichtextboxEx1.Font = New Font(nowfont, f)
+            RichtextboxEx1.Font = New Font(nowfont, CSng(Val(_fontsize)))
         End If
 
         If wininiwidth > 300 And wininiheight > 300 Then
@@ -370,7 +369,7 @@ Partial Public Class MainWin
             End If
 
         Catch ex As Exception
-            Debug.WriteLine(ex.Message & vbCrLf & ex.StackTrace.ToString)
+            Debug.WriteLine(ex.Message & vbCrLf & ex.StackTrace)
         End Try
     End Sub
 
