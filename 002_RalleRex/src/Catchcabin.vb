@@ -221,7 +221,7 @@ Public Class Catchcabin
             End If
 
         Catch ex As Exception
-            Debug.WriteLine(ex.Message + vbCrLf + ex.StackTrace.ToString())
+            Debug.WriteLine(ex.Message + vbCrLf + ex.StackTrace)
         End Try
     End Sub
 
@@ -335,7 +335,7 @@ Public Class Catchcabin
                 Me.Dispose()
             End If
         Catch ex As Exception
-            Debug.WriteLine(ex.Message + vbCrLf + ex.StackTrace.ToString())
+            Debug.WriteLine(ex.Message + vbCrLf + ex.StackTrace)
         End Try
     End Sub
 
@@ -357,16 +357,14 @@ Public Class Catchcabin
 
     Private Function sendsms(ByVal content As String, ByVal tel As String) As Boolean
         Dim response As String
-        Dim mobiles As String
         Dim pwd As String
         Dim msgcontent As String = content + "【民航信息】"
         Dim userid As String = "YOUR_SMS_USERID"
         pwd = "YOUR_SMS_PASSWORD"
-        mobiles = tel
         ' The gateway's address is the setting 3in1.ini [SMSGATEWAY] URL, else the built-in one.
         Dim gateway As String = New Cini(Application.StartupPath & "\3in1.ini").ReadValue("SMSGATEWAY", "URL")
         If gateway = "" Then gateway = "203.0.113.10:5169"
-        response = Me.doGetRequest("http://" + gateway + "/HttpPostSendSms1.aspx?userid=" + userid + "&pwd=" + pwd + "&mobiles=" + mobiles + "&msgcontent=" + msgcontent)
+        response = Me.doGetRequest("http://" + gateway + "/HttpPostSendSms1.aspx?userid=" + userid + "&pwd=" + pwd + "&mobiles=" + tel + "&msgcontent=" + msgcontent)
         Debug.WriteLine("Get response is: " + response)
         ' Only ErrorNumber 100 counts as sent. Any request failure gives an empty response and
         ' therefore False.

@@ -182,7 +182,7 @@ Public Class Cctool
                 MsgBox("添加任务成功!")
             End If
         Catch ex As Exception
-            Debug.WriteLine(ex.Message & vbCrLf & ex.StackTrace.ToString)
+            Debug.WriteLine(ex.Message & vbCrLf & ex.StackTrace)
         End Try
 
     End Sub
@@ -217,7 +217,7 @@ Public Class Cctool
                 End If
             Next
         Catch ex As Exception
-            Debug.WriteLine(ex.StackTrace.ToString)
+            Debug.WriteLine(ex.StackTrace)
         End Try
 
     End Sub
@@ -319,7 +319,7 @@ Public Class Cctool
             End If
 
         Catch ex As Exception
-            Debug.WriteLine(ex.StackTrace.ToString)
+            Debug.WriteLine(ex.StackTrace)
         End Try
 
     End Sub

@@ -19,14 +19,14 @@ Partial Public Class DetrPrint
         detrcmd(tktno, reception, detrtype)
     End Sub
 
-    Public Sub New(ByVal tktno As String, ByVal reception As String, ByVal MW As OfflinePrint, ByVal bindconfig As Socket, ByVal detrtype As String)
+    Public Sub New(ByVal tktno As String, ByVal reception As String, ByVal op As OfflinePrint, ByVal bindconfig As Socket, ByVal detrtype As String)
         _tktno = tktno
         If reception = "" Or reception.Length < 10 Then
             _reception = "0000000000"
         Else
             _reception = reception
         End If
-        _op = MW
+        _op = op
         _bindsocket = bindconfig
         _detrtype = detrtype
         detrcmd(tktno, reception, detrtype)

@@ -242,7 +242,7 @@ Partial Public Class MainWin
             Dim oneWba As MainWin.WBA = New MainWin.WBA(airlinewba, exepath & "airlineprice.html")
             ThreadPool.QueueUserWorkItem(AddressOf LoadWebProc, oneWba)
         Catch ex As Exception
-            Debug.WriteLine(ex.Message.ToString)
+            Debug.WriteLine(ex.Message)
         End Try
 
     End Sub

@@ -217,7 +217,7 @@ Partial Class MainWin
         If clips.Length > 2 Then
             ' Only one trailing CRLF is dropped, and only when the text is longer than 2
             ' characters. A clipboard holding just CRLF is pasted as is.
-            If Asc(clips(clips.Length - 1)) = 10 And Asc(clips(clips.Length - 2)) = 13 Then
+            If clips(clips.Length - 1) = vbLf And clips(clips.Length - 2) = vbCr Then
                 clips = Strings.Left(clips, clips.Length - 2)
             End If
         End If
@@ -252,7 +252,7 @@ Partial Class MainWin
     End Sub
 
     Private Sub ToolStripMenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
-        ' As 帮助 on the toolbar: the program's web tab, not Process.Start.
+        ' Opens the help site in the program's web tab, like 帮助 on the toolbar.
         webnav(helpsiteurl)
         TabControl1.SelectedTab = TabPage2
     End Sub

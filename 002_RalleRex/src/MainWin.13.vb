@@ -39,7 +39,6 @@ Partial Public Class MainWin
 
             ' The wide-character offsets apply to one line only, so they reset on every line.
             i = 0 : ik = 0
-            detrpline(ilen) = Microsoft.VisualBasic.Left(detrpline(ilen), Len(detrpline(ilen)))
             '"电子客票行程单"这种情况表示首行或末行有结果。
             '"发票以下"表示还有部分，没有写完，但是需要在下一屏中打印出来
 
@@ -333,7 +332,7 @@ Partial Public Class MainWin
     ''' returned as it is, not cut.
     ''' </summary>
     Private Function padc(ByVal str As String, ByVal tnum As Integer) As String
-        Dim blen() As Byte = ASCIIEncoding.Default.GetBytes(str)
+        Dim blen() As Byte = Encoding.Default.GetBytes(str)
         Dim plen As Integer = blen.Length
         If tnum >= plen Then
 

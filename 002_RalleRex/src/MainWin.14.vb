@@ -334,7 +334,7 @@ Partial Public Class MainWin
                 End If
             Catch ex As Exception
                 Debug.WriteLine(ex.Message)
-                MsgBox("导出" + str + "出错！" + ex.Message.ToString())
+                MsgBox("导出" + str + "出错！" + ex.Message)
             End Try
         End If
     End Sub

@@ -39,13 +39,9 @@ Partial Public Class MainWin
         Debug.WriteLine(Now & " " & Now.Millisecond)
 
 
-        Dim nowpoint As New Drawing.Point
-        nowpoint.X = e.Location.X
-        nowpoint.Y = e.Location.Y
-
         ' GetCharIndexFromPosition is 0-based and Mid is 1-based. Index 0 (the very first
         ' character) is excluded, so a token can never start the text.
-        Dim indexstr As Integer = RichtextboxEx1.GetCharIndexFromPosition(nowpoint)
+        Dim indexstr As Integer = RichtextboxEx1.GetCharIndexFromPosition(e.Location)
         Dim textstr As String = RichtextboxEx1.Text
 
         If indexstr > 0 And indexstr <= textstr.Length Then
@@ -158,11 +154,7 @@ Partial Public Class MainWin
         ' and the token lookup is skipped in that case.
         If Math.Abs(sender.MousePosition.X - oldmousex) > 0 Or Math.Abs(sender.MousePosition.Y - oldmousey) > 0 Then
             Dim textstr As String = RichtextboxEx1.Text
-            Dim nowpoint As New Drawing.Point
-            nowpoint.X = e.Location.X
-            nowpoint.Y = e.Location.Y
-
-            Dim indexstr As Integer = RichtextboxEx1.GetCharIndexFromPosition(nowpoint)
+            Dim indexstr As Integer = RichtextboxEx1.GetCharIndexFromPosition(e.Location)
 
 
             If indexstr > 0 And indexstr <= textstr.Length Then

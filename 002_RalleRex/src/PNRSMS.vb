@@ -57,7 +57,7 @@ Partial Public Class PNRSMS
                 MsgBox(reponse)
             End If
         Catch ex As Exception
-            Debug.WriteLine(ex.Message.ToString)
+            Debug.WriteLine(ex.Message)
             MsgBox("发生错误!")
         End Try
     End Sub
@@ -346,7 +346,7 @@ Partial Public Class PNRSMS
             Dim asy As New showleftcallback(AddressOf showleft)
             Me.Invoke(asy, smsleftsum)
         Catch ex As Exception
-            Debug.WriteLine(ex.Message.ToString)
+            Debug.WriteLine(ex.Message)
             MsgBox("发生错误!")
         End Try
     End Sub

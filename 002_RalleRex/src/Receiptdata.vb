@@ -42,9 +42,8 @@ Partial Public Class Receiptdata
         Dim tktendstr As String = ""
         Dim mytktnolist As New tktnolist
         Dim tktstr As String = Trim(tktno)
-        Dim mw2 = Microsoft.VisualBasic.Right(tktstr, 10)
         _mwcontrol = mw
-        tktstr = Trim(mw2)
+        tktstr = Trim(Microsoft.VisualBasic.Right(tktstr, 10))
         ispnr = False
         '提取出小写字母，改成大写字母
         If Not IsNumeric(Mid(tktstr, 1, 1)) Then
@@ -73,7 +72,6 @@ Partial Public Class Receiptdata
             Else
                 cmdstr = "TRAVELSKY-ITIN:TN/" + Replace(Trim(tktno), "-", "") + ",{system=tip" + channelnode + ";language=" + lang + ";ET=Y}||TIME=" & nowstr
                 pnr = MyDES.Encrypt(cmdstr, LCase(Microsoft.VisualBasic.Left(MD5Encrypt(tktstr), 8)))
-                tktstarstr = "<ITINERARY>"
                 tktstarstr = "<ITINERARY>"
                 tktendstr = "</ITINERARY>"
             End If
@@ -325,9 +323,8 @@ Partial Public Class Receiptdata
         Dim tktendstr As String = ""
         Dim mytktnolist As New tktnolist
         Dim tktstr As String = Trim(tktno)
-        Dim mw2 = Microsoft.VisualBasic.Right(tktstr, 10)
         _mwcontrol = mw
-        tktstr = Trim(mw2)
+        tktstr = Trim(Microsoft.VisualBasic.Right(tktstr, 10))
         ispnr = False
         '提取出小写字母，改成大写字母
         If Not IsNumeric(Mid(tktstr, 1, 1)) Then
@@ -518,7 +515,7 @@ Partial Public Class Receiptdata
         Dim currentskip As String
         Dim xmlcontent As String
         Dim aoe As String
-        Dim ProviderService() As String
+        Dim segments() As String
         Dim vc As String
         Dim baggage() As String
         Dim issueat As String
@@ -571,7 +568,7 @@ Partial Public Class Receiptdata
         Dim ET As String
         Dim RECEIPTPNT As String
         Dim CONJTKT As String
-        Dim TKTSTATUS As String
+        Dim TKTSTR As String
         Dim ticketstatus As String
         Dim ISSUEDBY As String
         Dim ISSUEDDATE As String
@@ -623,22 +620,22 @@ Partial Public Class Receiptdata
         Dim taxcount As Integer
         start_place = InStr(backtktstr, "<ITINERARY>", CompareMethod.Binary)
         end_place = InStr(backtktstr, "</TICKETS>", CompareMethod.Binary)
-        TKTSTATUS = ""
+        TKTSTR = ""
         If end_place > start_place Then
-            TKTSTATUS = Mid(backtktstr, start_place, end_place - start_place + 10)
+            TKTSTR = Mid(backtktstr, start_place, end_place - start_place + 10)
         End If
-        PNRNO = GetXmlValue(TKTSTATUS, "PNRNO")
-        AIRLINEPNRNO = GetXmlValue(TKTSTATUS, "AIRLINEPNRNO")
-        SYSTEM = GetXmlValue(TKTSTATUS, "SYSTEM")
-        E_TICKETNO = GetXmlValue(TKTSTATUS, "TKTN")
-        exchangetkt = GetXmlValue(TKTSTATUS, "EXCHTKT")
-        ET = GetXmlValue(TKTSTATUS, "ET")
-        TOURNO = GetXmlValue(TKTSTATUS, "RECEIPTPNT")
-        CONJTKT = GetXmlValue(TKTSTATUS, "CONJTKT")
-        ticketstatus = GetXmlValue(TKTSTATUS, "TKTSTATUS")
-        ISSUEDBY = GetXmlValue(TKTSTATUS, "ISSUEDBY")
-        ISSUEDDATE = GetXmlValue(TKTSTATUS, "ISSUEDDATE")
-        ER = GetXmlValue(TKTSTATUS, "ER")
+        PNRNO = GetXmlValue(TKTSTR, "PNRNO")
+        AIRLINEPNRNO = GetXmlValue(TKTSTR, "AIRLINEPNRNO")
+        SYSTEM = GetXmlValue(TKTSTR, "SYSTEM")
+        E_TICKETNO = GetXmlValue(TKTSTR, "TKTN")
+        exchangetkt = GetXmlValue(TKTSTR, "EXCHTKT")
+        ET = GetXmlValue(TKTSTR, "ET")
+        TOURNO = GetXmlValue(TKTSTR, "RECEIPTPNT")
+        CONJTKT = GetXmlValue(TKTSTR, "CONJTKT")
+        ticketstatus = GetXmlValue(TKTSTR, "TKTSTATUS")
+        ISSUEDBY = GetXmlValue(TKTSTR, "ISSUEDBY")
+        ISSUEDDATE = GetXmlValue(TKTSTR, "ISSUEDDATE")
+        ER = GetXmlValue(TKTSTR, "ER")
         start_place = 0
         end_place = 0
         start_place = InStr(backtktstr, "<PASSENGERLIST>", CompareMethod.Binary)
@@ -654,48 +651,48 @@ Partial Public Class Receiptdata
         end_place = InStr(backtktstr, "</SEGMENTS>", CompareMethod.Binary)
         segstr = ""
         segstr = Mid(backtktstr, start_place, end_place - start_place + 11)
-        ProviderService = Split(segstr, "</SEGMENT>")
-        ReDim Airline(ProviderService.Count - 2)
-        ReDim flightnumber(ProviderService.Count - 2)
-        ReDim flightdate(ProviderService.Count - 2)
-        ReDim classofservice(ProviderService.Count - 2)
-        ReDim statuscode(ProviderService.Count - 2)
-        ReDim stopcode(ProviderService.Count - 2)
-        ReDim stops(ProviderService.Count - 2)
-        ReDim boardterminal(ProviderService.Count - 2)
-        ReDim offterminal(ProviderService.Count - 2)
-        ReDim boardcity(ProviderService.Count - 2)
-        ReDim offcity(ProviderService.Count - 2)
-        ReDim deptime(ProviderService.Count - 2)
-        ReDim dateofdeparture(ProviderService.Count - 2)
-        ReDim arrivaltime(ProviderService.Count - 2)
-        ReDim baggage(ProviderService.Count - 2)
-        ReDim fareBasis(ProviderService.Count - 2)
-        ReDim NVA(ProviderService.Count - 2)
-        ReDim NVB(ProviderService.Count - 2)
-        For i = 0 To ProviderService.Count - 2
-            If InStr(ProviderService(i), "<NORMAL>", CompareMethod.Binary) > 0 Then
-                Airline(i) = GetXmlValue(ProviderService(i), "AIRLINE")
-                flightnumber(i) = GetXmlValue(ProviderService(i), "FLIGHTNO")
-                flightdate(i) = GetXmlValue(ProviderService(i), "DATE")
-                classofservice(i) = GetXmlValue(ProviderService(i), "CLASS")
-                statuscode(i) = GetXmlValue(ProviderService(i), "SEATSTATUS")
-                stopcode(i) = GetXmlValue(ProviderService(i), "SEGSTATUS")
-                stops(i) = GetXmlValue(ProviderService(i), "STOPS")
-                boardterminal(i) = GetXmlValue(ProviderService(i), "ORI_TERMINAL")
-                offterminal(i) = GetXmlValue(ProviderService(i), "DEST_TERMINAL")
-                boardcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(ProviderService(i), "ORIGIN"), 3)
-                offcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(ProviderService(i), "DEST"), 3)
-                deptime(i) = GetXmlValue(ProviderService(i), "DEPTIME")
-                dateofdeparture(i) = GetXmlValue(ProviderService(i), "DEPDATE")
-                arrivaltime(i) = GetXmlValue(ProviderService(i), "ARRTIME")
-                baggage(i) = GetXmlValue(ProviderService(i), "BAGGAGE")
-                fareBasis(i) = GetXmlValue(ProviderService(i), "FAREBASIS")
-                NVA(i) = GetXmlValue(ProviderService(i), "NVA")
-                NVB(i) = GetXmlValue(ProviderService(i), "NVB")
-            ElseIf InStr(ProviderService(i), "<ARNK>", CompareMethod.Binary) > 0 Then
-                boardcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(ProviderService(i), "ORIGIN"), 3)
-                offcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(ProviderService(i), "DEST"), 3)
+        segments = Split(segstr, "</SEGMENT>")
+        ReDim Airline(segments.Count - 2)
+        ReDim flightnumber(segments.Count - 2)
+        ReDim flightdate(segments.Count - 2)
+        ReDim classofservice(segments.Count - 2)
+        ReDim statuscode(segments.Count - 2)
+        ReDim stopcode(segments.Count - 2)
+        ReDim stops(segments.Count - 2)
+        ReDim boardterminal(segments.Count - 2)
+        ReDim offterminal(segments.Count - 2)
+        ReDim boardcity(segments.Count - 2)
+        ReDim offcity(segments.Count - 2)
+        ReDim deptime(segments.Count - 2)
+        ReDim dateofdeparture(segments.Count - 2)
+        ReDim arrivaltime(segments.Count - 2)
+        ReDim baggage(segments.Count - 2)
+        ReDim fareBasis(segments.Count - 2)
+        ReDim NVA(segments.Count - 2)
+        ReDim NVB(segments.Count - 2)
+        For i = 0 To segments.Count - 2
+            If InStr(segments(i), "<NORMAL>", CompareMethod.Binary) > 0 Then
+                Airline(i) = GetXmlValue(segments(i), "AIRLINE")
+                flightnumber(i) = GetXmlValue(segments(i), "FLIGHTNO")
+                flightdate(i) = GetXmlValue(segments(i), "DATE")
+                classofservice(i) = GetXmlValue(segments(i), "CLASS")
+                statuscode(i) = GetXmlValue(segments(i), "SEATSTATUS")
+                stopcode(i) = GetXmlValue(segments(i), "SEGSTATUS")
+                stops(i) = GetXmlValue(segments(i), "STOPS")
+                boardterminal(i) = GetXmlValue(segments(i), "ORI_TERMINAL")
+                offterminal(i) = GetXmlValue(segments(i), "DEST_TERMINAL")
+                boardcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(segments(i), "ORIGIN"), 3)
+                offcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(segments(i), "DEST"), 3)
+                deptime(i) = GetXmlValue(segments(i), "DEPTIME")
+                dateofdeparture(i) = GetXmlValue(segments(i), "DEPDATE")
+                arrivaltime(i) = GetXmlValue(segments(i), "ARRTIME")
+                baggage(i) = GetXmlValue(segments(i), "BAGGAGE")
+                fareBasis(i) = GetXmlValue(segments(i), "FAREBASIS")
+                NVA(i) = GetXmlValue(segments(i), "NVA")
+                NVB(i) = GetXmlValue(segments(i), "NVB")
+            ElseIf InStr(segments(i), "<ARNK>", CompareMethod.Binary) > 0 Then
+                boardcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(segments(i), "ORIGIN"), 3)
+                offcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(segments(i), "DEST"), 3)
                 flightdate(i) = "VOID"
                 stopcode(i) = "VOID"
                 Airline(i) = ""
@@ -712,25 +709,25 @@ Partial Public Class Receiptdata
                 fareBasis(i) = ""
                 NVA(i) = ""
                 NVB(i) = ""
-            ElseIf InStr(ProviderService(i), "<OPEN>", CompareMethod.Binary) > 0 Then
-                Airline(i) = GetXmlValue(ProviderService(i), "AIRLINE")
+            ElseIf InStr(segments(i), "<OPEN>", CompareMethod.Binary) > 0 Then
+                Airline(i) = GetXmlValue(segments(i), "AIRLINE")
                 flightnumber(i) = "OPEN"
                 flightdate(i) = "OPEN"
-                classofservice(i) = GetXmlValue(ProviderService(i), "CLASS")
-                statuscode(i) = GetXmlValue(ProviderService(i), "SEATSTATUS")
-                stopcode(i) = GetXmlValue(ProviderService(i), "SEGSTATUS")
-                stops(i) = GetXmlValue(ProviderService(i), "STOPS")
-                boardterminal(i) = GetXmlValue(ProviderService(i), "ORI_TERMINAL")
-                offterminal(i) = GetXmlValue(ProviderService(i), "DEST_TERMINAL")
-                boardcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(ProviderService(i), "ORIGIN"), 3)
-                offcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(ProviderService(i), "DEST"), 3)
-                deptime(i) = GetXmlValue(ProviderService(i), "DEPTIME")
-                dateofdeparture(i) = GetXmlValue(ProviderService(i), "DEPDATE")
-                arrivaltime(i) = GetXmlValue(ProviderService(i), "ARRTIME")
-                baggage(i) = GetXmlValue(ProviderService(i), "BAGGAGE")
-                fareBasis(i) = GetXmlValue(ProviderService(i), "FAREBASIS")
-                NVA(i) = GetXmlValue(ProviderService(i), "NVA")
-                NVB(i) = GetXmlValue(ProviderService(i), "NVB")
+                classofservice(i) = GetXmlValue(segments(i), "CLASS")
+                statuscode(i) = GetXmlValue(segments(i), "SEATSTATUS")
+                stopcode(i) = GetXmlValue(segments(i), "SEGSTATUS")
+                stops(i) = GetXmlValue(segments(i), "STOPS")
+                boardterminal(i) = GetXmlValue(segments(i), "ORI_TERMINAL")
+                offterminal(i) = GetXmlValue(segments(i), "DEST_TERMINAL")
+                boardcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(segments(i), "ORIGIN"), 3)
+                offcity(i) = Microsoft.VisualBasic.Left(GetXmlValue(segments(i), "DEST"), 3)
+                deptime(i) = GetXmlValue(segments(i), "DEPTIME")
+                dateofdeparture(i) = GetXmlValue(segments(i), "DEPDATE")
+                arrivaltime(i) = GetXmlValue(segments(i), "ARRTIME")
+                baggage(i) = GetXmlValue(segments(i), "BAGGAGE")
+                fareBasis(i) = GetXmlValue(segments(i), "FAREBASIS")
+                NVA(i) = GetXmlValue(segments(i), "NVA")
+                NVB(i) = GetXmlValue(segments(i), "NVB")
             End If
         Next
         start_place = 0
@@ -787,13 +784,13 @@ Partial Public Class Receiptdata
             paymentway = "CASH"
         End If
         Dim byticket As String = ""
-        byticket = "" + Chr(30) + "DETR:TN/" & tn & Chr(13)
-        byticket = byticket + "ISSUED BY: " & ISSUEDBY.PadRight(26) + "ORG/DST: " & boardcity(0) & "/" & offcity(UBound(offcity)) & Microsoft.VisualBasic.Space(17) & ET & Chr(13)
-        byticket = byticket + "E/R: " & ER & " " & Chr(13)
-        byticket = byticket + "TOUR CODE: " + Microsoft.VisualBasic.Space(51) + TOURNO.PadRight(17) + Chr(13)
-        byticket = byticket + "PASSENGER: " & NAME & Chr(13)
-        byticket = byticket + "EXCH: " & exchangetkt.PadRight(30) & "CONJ TKT: " & CONJTKT & Chr(13)
-        For i = 0 To ProviderService.Count - 2
+        byticket = "" + Chr(30) + "DETR:TN/" & tn & vbCr
+        byticket = byticket + "ISSUED BY: " & ISSUEDBY.PadRight(26) + "ORG/DST: " & boardcity(0) & "/" & offcity(UBound(offcity)) & Microsoft.VisualBasic.Space(17) & ET & vbCr
+        byticket = byticket + "E/R: " & ER & " " & vbCr
+        byticket = byticket + "TOUR CODE: " + Microsoft.VisualBasic.Space(51) + TOURNO.PadRight(17) + vbCr
+        byticket = byticket + "PASSENGER: " & NAME & vbCr
+        byticket = byticket + "EXCH: " & exchangetkt.PadRight(30) & "CONJ TKT: " & CONJTKT & vbCr
+        For i = 0 To segments.Count - 2
             byticket = byticket + stops(i).PadRight(2) & _
                              IIf(i = 0, "FM:", "TO:") & _
                              i + 1 & _
@@ -807,10 +804,10 @@ Partial Public Class Receiptdata
                              fareBasis(i).PadRight(10) & " " & _
                              IIf(NVA(i) = "" And NVB(i) = "", "             ", NVB(i).PadRight(6) + "/" + NVA(i).PadRight(6)) & " " & _
                              baggage(i).PadRight(3) & " " & _
-                             stopcode(i).PadRight(12) & Chr(13)
-            byticket = byticket + Microsoft.VisualBasic.Space(5) + boardterminal(i).PadRight(2) + offterminal(i).PadRight(2) + " RL:" + PNRNO.PadRight(6) + "  /" + AIRLINEPNRNO.PadRight(6) + SYSTEM.PadRight(2) + Chr(13)
-            If i = ProviderService.Count - 2 Then
-                byticket = byticket + "  TO: " & offcity(i) & Chr(13)
+                             stopcode(i).PadRight(12) & vbCr
+            byticket = byticket + Microsoft.VisualBasic.Space(5) + boardterminal(i).PadRight(2) + offterminal(i).PadRight(2) + " RL:" + PNRNO.PadRight(6) + "  /" + AIRLINEPNRNO.PadRight(6) + SYSTEM.PadRight(2) + vbCr
+            If i = segments.Count - 2 Then
+                byticket = byticket + "  TO: " & offcity(i) & vbCr
             End If
         Next
 
@@ -818,22 +815,22 @@ Partial Public Class Receiptdata
         byticket = byticket & "FC: "
         For i = 0 To FC.Length - 1
             If i Mod 72 = 0 Then
-                byticket = byticket + Mid(FC, j * 72 + 1, 72) + Chr(13)
+                byticket = byticket + Mid(FC, j * 72 + 1, 72) + vbCr
                 j = j + 1
             End If
 
         Next i
-        byticket = byticket + ("FARE:").PadRight(16) & CURRENCY.PadRight(3) & AMOUNT.PadLeft(8) & "|FOP:" + paymentway + Chr(13)
+        byticket = byticket + ("FARE:").PadRight(16) & CURRENCY.PadRight(3) & AMOUNT.PadLeft(8) & "|FOP:" + paymentway + vbCr
         For i = 0 To UBound(TAX) - 1
             If i = 0 Then
-                byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|OI:" + Chr(13)
+                byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|OI:" + vbCr
             ElseIf i = 1 Then
-                byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|" + Chr(13)
+                byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|" + vbCr
             ElseIf i = 2 Then
                 If TAX.Count > 3 Then
-                    byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|FOR ALL TAXES: " + Chr(30) + "DETR:TN/" + tn + ",X" + Chr(13)
+                    byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|FOR ALL TAXES: " + Chr(30) + "DETR:TN/" + tn + ",X" + vbCr
                 Else
-                    byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|" + Chr(13)
+                    byticket = byticket + ("TAX:").PadRight(16) & TAXCURRENCY(i).PadRight(3) & TAXAMOUNTList(i).PadLeft(8) & "|" + vbCr
                 End If
             End If
         Next

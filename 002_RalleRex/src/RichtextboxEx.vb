@@ -57,7 +57,7 @@ Public Class RichtextboxEx
 
     Public Shadows Property Rtf As String
         Get
-            Return Unhide(Windowslines(MyBase.Rtf))
+            Return Unhide(WindowsRtf(MyBase.Rtf))
         End Get
         Set(ByVal value As String)
             ' RichEdit takes the last paragraph mark as the end of the text; Mono makes a line of it,
@@ -69,15 +69,15 @@ Public Class RichtextboxEx
 
     Public Shadows Property SelectedRtf As String
         Get
-            Return Unhide(Windowslines(MyBase.SelectedRtf))
+            Return Unhide(WindowsRtf(MyBase.SelectedRtf))
         End Get
         Set(ByVal value As String)
             Dim start As Integer = Me.SelectionStart
             Dim rest As Integer = Me.TextLength - Me.SelectionLength
-            Dim breaks As Integer = Lines(Me.Text) - Lines(Me.SelectedText) + System.Text.RegularExpressions.Regex.Matches(value, "\\par(?![a-z])").Count
+            Dim breaks As Integer = LineBreaks(Me.Text) - LineBreaks(Me.SelectedText) + System.Text.RegularExpressions.Regex.Matches(value, "\\par(?![a-z])").Count
             MyBase.SelectedRtf = Escaped(Hide(value))
             Dim after As Integer = start + Me.TextLength - rest
-            If Lines(Me.Text) < breaks And after < Me.TextLength Then
+            If LineBreaks(Me.Text) < breaks And after < Me.TextLength Then
                 ' Mono drops the line break that follows where paragraphs are put in.
                 after += 1
                 Me.Select(after, 0)
@@ -223,7 +223,7 @@ Public Class RichtextboxEx
             End Function, System.Text.RegularExpressions.RegexOptions.Singleline)
     End Function
 
-    ' Runs of tag characters (as Windowslines writes them) as "\v text\v0 " again.
+    ' Runs of tag characters (as WindowsRtf writes them) as "\v text\v0 " again.
     Private Shared Function Unhide(ByVal rtf As String) As String
         If Not OnMono OrElse rtf Is Nothing Then Return rtf
         Return System.Text.RegularExpressions.Regex.Replace(rtf, "(?:\\u-9408\?\\u-(9[0-2]\d\d)\?)+",
@@ -257,13 +257,13 @@ Public Class RichtextboxEx
     ''' writes them as they are) and characters beyond Latin-1 as \u escapes (Mono writes them as \'
     ''' with four hex digits, which no reader takes).
     ''' </summary>
-    Private Shared Function Windowslines(ByVal rtf As String) As String
+    Private Shared Function WindowsRtf(ByVal rtf As String) As String
         rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "\\'([0-9A-F]{4})", Function(m) "\u" & CShort(Convert.ToInt32(m.Groups(1).Value, 16) - If(Convert.ToInt32(m.Groups(1).Value, 16) > 32767, 65536, 0)) & "?")
         rtf = System.Text.RegularExpressions.Regex.Replace(rtf, "[\x00-\x08\x0B\x0C\x0E-\x1F]", Function(m) "\'" & Hex(AscW(m.Value)).ToLower().PadLeft(2, "0"c))
         Return rtf.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
     End Function
 
-    Private Shared Function Lines(ByVal text As String) As Integer
+    Private Shared Function LineBreaks(ByVal text As String) As Integer
         Return text.Length - text.Replace(vbLf, "").Length
     End Function
 

@@ -90,7 +90,7 @@ Public Class ShortCut
             Return "↓"
         ElseIf keycode = Keys.Escape Then
             Return "ESC"
-        ElseIf keycode = 192 Then
+        ElseIf keycode = Keys.Oemtilde Then
             Return "~"
         ElseIf keycode = Keys.OemMinus Then
             Return "-"
@@ -156,7 +156,7 @@ Public Class ShortCut
         ElseIf key = "ESC" Then
             Return Keys.Escape
         ElseIf key = "~" Or key = "`" Then
-            Return 192
+            Return Keys.Oemtilde
         ElseIf key = "-" Then
             Return Keys.OemMinus
         ElseIf key = "=" Then
@@ -273,7 +273,7 @@ Public Class ShortCut
 
     Private Sub ShortView1_Click(sender As Object, e As System.EventArgs) Handles ShortView1.Click
         If ShortView1.SelectedItems.Count > 0 Then
-            Dim [cstr] As String = ""
+            Dim keyname As String = ""
             Dim desc As String = ""
             Dim ctrl As String = ""
             Dim salt As String = ""
@@ -283,7 +283,7 @@ Public Class ShortCut
             Dim cmd As String = ShortView1.SelectedItems(0).SubItems(1).Text
             desc = ShortView1.SelectedItems(0).SubItems(2).Text
             If InStr(kc, "+") = 0 Then
-                [cstr] = kc
+                keyname = kc
             Else
                 If InStr(kc, "CTRL") > 0 Then
                     ctrl = "CTRL"
@@ -293,7 +293,7 @@ Public Class ShortCut
                 End If
                 ' The key name is the text after the last "+", for example "CTRL+ALT+F5" gives
                 ' "F5".
-                [cstr] = Strings.Right(kc, Len(kc) - InStrRev(kc, "+"))
+                keyname = Strings.Right(kc, Len(kc) - InStrRev(kc, "+"))
             End If
             If ctrl <> "" Then
                 CheckBox1.Checked = True
@@ -307,7 +307,7 @@ Public Class ShortCut
                 CheckBox2.Checked = False
             End If
 
-            ComboBox1.Text = [cstr]
+            ComboBox1.Text = keyname
             TextBox1.Text = cmd
             TextBox2.Text = desc
         End If

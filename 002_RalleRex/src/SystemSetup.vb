@@ -541,9 +541,9 @@ Public Class SystemSetup
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim printform As New Printer_Format
         ' Width and height are in millimetres from TextBox2 and TextBox3, for example 210 by
-        ' 101.5. Val gives 0 for non-numeric text. Only a return of 2 counts as created.
+        ' 101.5. Val gives 0 for non-numeric text. Only FORM_ADDED counts as created.
         Dim nf As Integer = printform.SelectForm(TextBox1.Text, Me.Handle, Allprinter.Text, Val(TextBox2.Text), Val(TextBox3.Text), True, 0)
-        If nf = 2 Then
+        If nf = Printer_Format.FORM_ADDED Then
             ListBox1.Items.Add(TextBox1.Text)
             MsgBox("创建成功!")
         Else

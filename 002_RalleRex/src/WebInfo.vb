@@ -150,15 +150,15 @@ Public Class WebInfo
     ''' caught, so bad gzip data or file errors reach the caller after Finally closes the streams.
     ''' </summary>
     Public Sub DecompressFileFrombyte(ByVal bytes() As Byte, ByVal destinationFile As String)
-        Dim depressedStream As IO.Stream = Nothing
+        Dim compressedStream As IO.Stream = Nothing
         Dim fs As System.IO.FileStream = Nothing
         Dim decompressStream As GZipStream = Nothing
         Dim iSize As Integer
         Try
-            depressedStream = New System.IO.MemoryStream(bytes)
+            compressedStream = New System.IO.MemoryStream(bytes)
             ' leaveOpen is True, so closing the gzip stream leaves the memory stream open. The
             ' Finally block closes it separately.
-            decompressStream = New GZipStream(depressedStream, CompressionMode.Decompress, True)
+            decompressStream = New GZipStream(compressedStream, CompressionMode.Decompress, True)
 
             Dim output As New System.IO.MemoryStream()
             Dim chunk(4095) As Byte
@@ -178,7 +178,7 @@ Public Class WebInfo
         Catch ex As ApplicationException
             System.Diagnostics.Debug.WriteLine(ex.Message)
         Finally
-            If depressedStream IsNot Nothing Then depressedStream.Close()
+            If compressedStream IsNot Nothing Then compressedStream.Close()
             If decompressStream IsNot Nothing Then decompressStream.Close()
             If fs IsNot Nothing Then fs.Close()
         End Try
