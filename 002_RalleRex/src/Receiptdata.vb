@@ -36,7 +36,6 @@ Partial Public Class Receiptdata
         Dim outstring As String = ""
         Dim channelnode As String = ""
         _rebackdata = ""
-        Dim s1 As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         timesum = 0
         Dim tktstarstr As String = ""
         Dim tktendstr As String = ""
@@ -317,7 +316,6 @@ Partial Public Class Receiptdata
         Dim outstring As String = ""
         Dim channelnode As String = ""
         _rebackdata = ""
-        Dim s1 As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZ"
         timesum = 0
         Dim tktstarstr As String = ""
         Dim tktendstr As String = ""
@@ -610,7 +608,6 @@ Partial Public Class Receiptdata
         Dim IATANUMBER As String
         Dim pnrstr As String
         Dim segstr As String
-        Dim aaa As String
         Dim backtktstr As String = tktcontent
         backtktstr = Replace(backtktstr, """", "'")
         Dim start_place As Integer
