@@ -27,7 +27,6 @@ Partial Public Class MainWin
     Private Const WM_KEYDOWN As Integer = &H100
     Private Const VK_RETURN As Integer = &HD
     Private Const WM_CHAR As Integer = 258
-    Private Const WM_SETTEXT As Integer = &HC
     Private Const WM_CLEAR As Integer = &H303
 #End Region
 
