@@ -420,8 +420,10 @@ Partial Public Class MainWin
             If e.KeyCode <> Keys.Left And e.KeyCode <> Keys.Up And e.KeyCode <> Keys.Right _
                 And e.KeyCode <> Keys.Down And e.KeyCode <> Keys.Escape And e.KeyCode <> Keys.Back Then
                 ' "ProcessKey" is the key an IME reports while composing, so it is left alone, as
-                ' are Enter and keys held with Ctrl or Alt: only a typed character replaces the next.
-                If e.KeyCode.ToString <> "ProcessKey" And overwriteMode = True And e.KeyCode <> Keys.Enter And Not e.Control And Not e.Alt Then
+                ' are Enter, the paging, editing and function keys and keys held with Ctrl or Alt: only
+                ' a typed character replaces the next.
+                If e.KeyCode.ToString <> "ProcessKey" And overwriteMode = True And e.KeyCode <> Keys.Enter And Not e.Control And Not e.Alt _
+                    And Not (e.KeyCode >= Keys.PageUp And e.KeyCode <= Keys.Help) And Not (e.KeyCode >= Keys.F1 And e.KeyCode <= Keys.F24) Then
                     If DirectCast(sender, RichtextboxEx).SelectionLength = 0 And DirectCast(sender, RichtextboxEx).SelectionStart < DirectCast(sender, RichtextboxEx).TextLength Then
                         DirectCast(sender, RichtextboxEx).SelectionLength = 1
                         SendKeys.Send("{left}")

@@ -147,6 +147,9 @@ Public Class KeysTests
         ' Keys with Ctrl type no character: nothing is taken to be typed over.
         preview.Invoke(_mw, {_box, New PreviewKeyDownEventArgs(Keys.Control Or Keys.V)})
         Assert.Equal(0, _box.SelectionLength)
+        ' Nor does Insert, which only switches the mode.
+        preview.Invoke(_mw, {_box, New PreviewKeyDownEventArgs(Keys.Insert)})
+        Assert.Equal(0, _box.SelectionLength)
     End Sub
 
     <Fact>

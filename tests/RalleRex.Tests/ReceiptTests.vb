@@ -232,6 +232,19 @@ Public Class ReceiptHostTests
         Assert.Contains("FLIGHTNO: 1501", page.ToString())
     End Sub
 
+    <Fact>
+    Public Sub ItineraryInTraditionalChineseIsDeclaredBig5()
+        invoicelang = "繁体"
+        invoiceformat = "国航"
+        Using boxes As New MsgBoxAnswers
+            Call New Receiptdata().querydata("R", "行程单:电子客票", "", "999-1234567890", mw)
+            Pump(Function() mw.ListView1.Items.Count > 0)
+            Assert.Empty(boxes.Texts)
+        End Using
+        Dim reply As String = mw.ListView1.Items(0).SubItems(1).Text
+        Assert.StartsWith("<?xml version='1.0' encoding='BIG5'?><?xml-stylesheet type='text/xsl' href='CA\ItinBSPCHT.xsl'?>", reply)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         sock.client_close(False)
         mw.Dispose()
