@@ -323,7 +323,7 @@ Partial Public Class MainWin
         targetLine = RichtextboxEx1.GetLineFromCharIndex(RichtextboxEx1.SelectionStart) + 20
         If targetLine > lastLine Then targetLine = lastLine
         lineStart = RichtextboxEx1.GetFirstCharIndexFromLine(targetLine)
-        RichtextboxEx1.SelectionStart = lineStart + 1
+        RichtextboxEx1.Select(lineStart + 1, 0)
         pos = RichtextboxEx1.GetPositionFromCharIndex(lineStart)
         ' The box is sized to its content inside the panel, so paging scrolls the panel rather
         ' than the box.
@@ -341,7 +341,7 @@ Partial Public Class MainWin
         Else
             lineStart = 1
         End If
-        RichtextboxEx1.SelectionStart = lineStart + 1
+        RichtextboxEx1.Select(lineStart + 1, 0)
         pos = RichtextboxEx1.GetPositionFromCharIndex(lineStart)
         PanelEx1.VerticalScroll.Value = pos.Y
         e.Handled = True

@@ -276,7 +276,7 @@ Partial Public Class Receiptdata
             ElseIf receipttype = "行程单:电子客票" Then
                 If encodename = "BIG5" Then
                     reback = StrConv(reback, vbTraditionalChinese)
-                    reback = System.Text.Encoding.Default.GetString(System.Text.Encoding.Convert(System.Text.Encoding.GetEncoding(936), System.Text.Encoding.GetEncoding(950), System.Text.Encoding.Default.GetBytes(reback)))
+                    reback = System.Text.Encoding.GetEncoding(936).GetString(System.Text.Encoding.Convert(System.Text.Encoding.GetEncoding(936), System.Text.Encoding.GetEncoding(950), System.Text.Encoding.GetEncoding(936).GetBytes(reback)))
                 End If
                 reback = "<?xml version='1.0' encoding='" + encodename + "'?><?xml-stylesheet type='text/xsl' href='" + formatfolder + invoicexslname + "'?>" + reback
                 If showlocalagent And Not InStr(reback, "<ITINERARY>") = 0 Then
@@ -289,13 +289,13 @@ Partial Public Class Receiptdata
             ElseIf receipttype = "行程单:普通" Then
                 If encodename = "BIG5" Then
                     reback = StrConv(reback, vbTraditionalChinese)
-                    reback = System.Text.Encoding.Default.GetString(System.Text.Encoding.Convert(System.Text.Encoding.GetEncoding(936), System.Text.Encoding.GetEncoding(950), System.Text.Encoding.Default.GetBytes(reback)))
+                    reback = System.Text.Encoding.GetEncoding(936).GetString(System.Text.Encoding.Convert(System.Text.Encoding.GetEncoding(936), System.Text.Encoding.GetEncoding(950), System.Text.Encoding.GetEncoding(936).GetBytes(reback)))
                 End If
                 reback = "<?xml version='1.0' encoding='" + encodename + "'?><?xml-stylesheet type='text/xsl' href='" + formatfolder + invoicexslname + "'?>" + reback
             ElseIf receipttype = "行程单:PNR" Then
                 If encodename = "BIG5" Then
                     reback = StrConv(reback, vbTraditionalChinese)
-                    reback = System.Text.Encoding.Default.GetString(System.Text.Encoding.Convert(System.Text.Encoding.GetEncoding(936), System.Text.Encoding.GetEncoding(950), System.Text.Encoding.Default.GetBytes(reback)))
+                    reback = System.Text.Encoding.GetEncoding(936).GetString(System.Text.Encoding.Convert(System.Text.Encoding.GetEncoding(936), System.Text.Encoding.GetEncoding(950), System.Text.Encoding.GetEncoding(936).GetBytes(reback)))
                 End If
                 reback = "<?xml version='1.0' encoding='" + encodename + "'?><?xml-stylesheet type='text/xsl' href='" + formatfolder + invoicexslname + "'?>" + reback
             End If

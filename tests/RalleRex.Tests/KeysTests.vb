@@ -144,6 +144,9 @@ Public Class KeysTests
         preview.Invoke(_mw, {_box, New PreviewKeyDownEventArgs(Keys.A)})
         Type("a")
         Assert.Equal(TrgCode & "rt ax1234", _box.Text)
+        ' Paging after it places the caret and selects nothing.
+        _mw.pagedown(_box, New KeyEventArgs(Keys.PageDown))
+        Assert.Equal(0, _box.SelectionLength)
         ' Keys with Ctrl type no character: nothing is taken to be typed over.
         preview.Invoke(_mw, {_box, New PreviewKeyDownEventArgs(Keys.Control Or Keys.V)})
         Assert.Equal(0, _box.SelectionLength)

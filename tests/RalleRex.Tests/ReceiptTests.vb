@@ -237,12 +237,15 @@ Public Class ReceiptHostTests
         invoicelang = "繁体"
         invoiceformat = "国航"
         Using boxes As New MsgBoxAnswers
-            Call New Receiptdata().querydata("R", "行程单:电子客票", "", "999-1234567890", mw)
+            Call New Receiptdata().querydata("R", "行程单:电子客票", "", "999-1234567892", mw)
             Pump(Function() mw.ListView1.Items.Count > 0)
             Assert.Empty(boxes.Texts)
         End Using
         Dim reply As String = mw.ListView1.Items(0).SubItems(1).Text
         Assert.StartsWith("<?xml version='1.0' encoding='BIG5'?><?xml-stylesheet type='text/xsl' href='CA\ItinBSPCHT.xsl'?>", reply)
+        ' The window writes the reply in code page 936, so its bytes are those of the BIG5 text.
+        Dim big5 As String = Text.Encoding.GetEncoding(950).GetString(Text.Encoding.GetEncoding(936).GetBytes(reply))
+        Assert.Contains("<NAME>張國際/機場</NAME>", big5)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
